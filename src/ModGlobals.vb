@@ -176,7 +176,7 @@ Partial Module ModGlobals
     ''' Long form of the date. Day 120 with SeasonID 2022 gives "October 17, 2022". bCaps uppercases
     ''' only the month name.
     ''' </summary>
-    Public Function ConvertFullDate(ByVal intDay As Integer, ByVal bCaps As Boolean) As String
+    Public Function ConvertFullDate(ByVal intDay As Integer, Optional ByVal bCaps As Boolean = False) As String
         Dim intWDay As Integer
         Dim intMonth As Integer
         Dim sDate As String

@@ -5,15 +5,17 @@ Public Class clsSuggestionList
     ''' <summary>
     ''' Returns Nothing instead of raising when the index or key has no entry.
     ''' </summary>
-    Public Function Item(Index) As clsSuggestion
+    Default Public ReadOnly Property Item(Index) As clsSuggestion
+        Get
         On Error GoTo Oops
 
         Item = mcolSuggestions.Item(Index)
 
-        Exit Function
+        Exit Property
 Oops:
         Item = Nothing
-    End Function
+        End Get
+    End Property
 
     Public Sub Add(ByVal oSuggestion As clsSuggestion)
         mcolSuggestions.Add(oSuggestion, CStr(SuggestionList.Count() + 1))

@@ -5,15 +5,17 @@ Public Class clsTeamList
     ''' <summary>
     ''' An Integer Index is a 1-based position, and a String Index is a TeamID key.
     ''' </summary>
-    Public Function Item(Index) As clsTeam
+    Default Public ReadOnly Property Item(Index) As clsTeam
+        Get
         On Error GoTo Oops
 
         Item = mcolTeams.Item(Index)
 
-        Exit Function
+        Exit Property
 Oops:
         Item = Nothing
-    End Function
+        End Get
+    End Property
 
     Public Sub Add(ByVal oTeam As clsTeam)
         ' Keyed by TeamID, so adding a second team with the same TeamID raises an error.

@@ -13,13 +13,13 @@ Public Class clsTeamRecord
     ''' Reading creates an empty entry on demand, so Get never returns Nothing. Set may still store
     ''' Nothing.
     ''' </summary>
-    Default Public Property Records(ByVal iIndex As Integer) As clsTeamRecordInd
+    Default Public Property Item(ByVal iIndex As Integer) As clsTeamRecordInd
         Get
             If mvarRecords(iIndex) Is Nothing Then
                 mvarRecords(iIndex) = New clsTeamRecordInd
             End If
 
-            Records = mvarRecords(iIndex)
+            Item = mvarRecords(iIndex)
         End Get
         Set(value As clsTeamRecordInd)
             mvarRecords(iIndex) = value

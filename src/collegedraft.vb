@@ -480,7 +480,7 @@ Partial Public Class collegedraft
     ''' Returns "warroom" Y or N. With no user loaded (UserLoaded 0), the war room is allowed and
     ''' WarRoomTeam is left unchanged.
     ''' </summary>
-    Function returnItems(ByVal webui As ElectricUI.WebUI, ByVal jsonObj) As Object
+    Function returnItems(ByVal webui As ElectricUI.WebUI, ByVal jsonObj As Object) As Object
 
 
         'Added 3/17/2022
@@ -510,14 +510,14 @@ Partial Public Class collegedraft
 
     End Function
 
-    Function loadStartDraft(ByVal webui As ElectricUI.WebUI, ByVal jsonObj) As Object
+    Function loadStartDraft(ByVal webui As ElectricUI.WebUI, ByVal jsonObj As Object) As Object
         'Load start draft
         StartDraft()
         Return Nothing
     End Function
 
 
-    Function loadEndDraft(ByVal webui As ElectricUI.WebUI, ByVal jsonObj) As Object
+    Function loadEndDraft(ByVal webui As ElectricUI.WebUI, ByVal jsonObj As Object) As Object
         'Load end draft
         EndDraft()
         Return Nothing
@@ -526,7 +526,7 @@ Partial Public Class collegedraft
     ''' <summary>
     ''' The button always shows the action the next click will take, the opposite of the new state.
     ''' </summary>
-    Function loadPlayPause(ByVal webui As ElectricUI.WebUI, ByVal jsonObj) As Object
+    Function loadPlayPause(ByVal webui As ElectricUI.WebUI, ByVal jsonObj As Object) As Object
         'Change button to play or pause accordingly, toggle status
         Dim sHTML As String
         If bDraftIsPaused = True Then
@@ -547,7 +547,7 @@ Partial Public Class collegedraft
     ''' <summary>
     ''' Returns "warroomok" Y or N for the pick now on the clock.
     ''' </summary>
-    Function checkWarRoom(ByVal webui As ElectricUI.WebUI, ByVal jsonObj) As Object
+    Function checkWarRoom(ByVal webui As ElectricUI.WebUI, ByVal jsonObj As Object) As Object
         'Added 3/17/2022
         'Check for war room
         Dim dictWarRoomOK As New Dictionary(Of String, Object)
@@ -589,7 +589,7 @@ Partial Public Class collegedraft
     ''' <summary>
     ''' Sets the paused state directly, whatever it was before.
     ''' </summary>
-    Function loadForcePause(ByVal webui As ElectricUI.WebUI, ByVal jsonObj) As Object
+    Function loadForcePause(ByVal webui As ElectricUI.WebUI, ByVal jsonObj As Object) As Object
         'Change button to pause
         Dim sHTML As String
         bDraftIsPaused = True
@@ -602,7 +602,7 @@ Partial Public Class collegedraft
     ''' <summary>
     ''' Resumes whatever the current state, and shows the pause action on the button.
     ''' </summary>
-    Function loadForcePlay(ByVal webui As ElectricUI.WebUI, ByVal jsonObj) As Object
+    Function loadForcePlay(ByVal webui As ElectricUI.WebUI, ByVal jsonObj As Object) As Object
         'Change button to pause
         Dim sHTML As String
         bDraftIsPaused = False
@@ -616,7 +616,7 @@ Partial Public Class collegedraft
     ''' Selection 0 with IncomingTrade False sets up a new offer from the user. loadViewOfferedTrade
     ''' instead sets IncomingTrade True and a chosen slot.
     ''' </summary>
-    Function loadOfferTrade(ByVal webui As ElectricUI.WebUI, ByVal jsonObj) As Object
+    Function loadOfferTrade(ByVal webui As ElectricUI.WebUI, ByVal jsonObj As Object) As Object
         'Offer trade
         iCollegeDraftTradeSelected = 0
         TradeCameFrom = "draft"
@@ -624,7 +624,7 @@ Partial Public Class collegedraft
         Return Nothing
     End Function
 
-    Function loadPopulateTrades(ByVal webui As ElectricUI.WebUI, ByVal jsonObj) As Object
+    Function loadPopulateTrades(ByVal webui As ElectricUI.WebUI, ByVal jsonObj As Object) As Object
         'Declares variables
         Dim intCount As Integer    'Holds values in for statements
         Dim sHTML As New StringBuilder  'StringBuilder variable to hold the html code
@@ -646,7 +646,7 @@ Partial Public Class collegedraft
 
     End Function
 
-    Function loadViewOfferedTrade(ByVal webui As ElectricUI.WebUI, ByVal jsonObj) As Object
+    Function loadViewOfferedTrade(ByVal webui As ElectricUI.WebUI, ByVal jsonObj As Object) As Object
 
         'Declare Variables
         iCollegeDraftTradeSelected = CInt(HelperLib.getValueFromJSDataObject(jsonObj, "iTradeToView", Nothing))

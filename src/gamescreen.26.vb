@@ -19,7 +19,7 @@ Partial Public Class gamescreen
     Dim iJerseyT() As Integer
 
 
-    Public Function loadYellRef(webui As WebUI, jsonObj) As Object
+    Public Function loadYellRef(webui As WebUI, jsonObj As Object) As Object
         Dim iTeam As Integer = getValueFromJSDataObject(jsonObj, "iTeam")
 
         YellRef(iTeam)
@@ -120,7 +120,7 @@ Partial Public Class gamescreen
         End If
     End Sub
 
-    Public Function loadCallTimeOut(webui As WebUI, jsonObj) As Object
+    Public Function loadCallTimeOut(webui As WebUI, jsonObj As Object) As Object
         Dim iTeam As Integer = getValueFromJSDataObject(jsonObj, "iTeam")
 
         'Call the time and flag it.
@@ -131,13 +131,13 @@ Partial Public Class gamescreen
         Return Nothing
     End Function
 
-    Public Function loadChangeSpeed(webui As WebUI, jsonObj) As Object
+    Public Function loadChangeSpeed(webui As WebUI, jsonObj As Object) As Object
         GameSimSpeed = getValueFromJSDataObject(jsonObj, "iSpeed")
 
         Return Nothing
     End Function
 
-    Public Function loadPlay(webui As WebUI, jsonObj) As Object
+    Public Function loadPlay(webui As WebUI, jsonObj As Object) As Object
         Dim jsResponse As New Dictionary(Of String, Object)
 
         ' FastForward is read before the sound check, so no ambience starts for a fast-forwarded
@@ -183,7 +183,7 @@ Partial Public Class gamescreen
 
     End Sub
 
-    Public Function loadUpdateCoaching(webui As WebUI, jsonObj) As Object
+    Public Function loadUpdateCoaching(webui As WebUI, jsonObj As Object) As Object
         Dim jsResponse As New Dictionary(Of String, Object)
 
         ' The strategy screen shows the visitor only when the visitor is user-controlled; in every
@@ -214,7 +214,7 @@ Partial Public Class gamescreen
         Return jsResponse
     End Function
 
-    Public Function loadUpdateTimeout(webui As WebUI, jsonObj) As Object
+    Public Function loadUpdateTimeout(webui As WebUI, jsonObj As Object) As Object
         Dim jsResponse As New Dictionary(Of String, Object)
 
         Dim iTeam As Integer
@@ -261,7 +261,7 @@ Partial Public Class gamescreen
         Return jsResponse
     End Function
 
-    Public Function loadCallPlay(webui As WebUI, jsonObj) As Object
+    Public Function loadCallPlay(webui As WebUI, jsonObj As Object) As Object
         Dim iTeam As Integer = getValueFromJSDataObject(jsonObj, "stratdisplayteam")
         Dim iPlay As Integer = getValueFromJSDataObject(jsonObj, "playcall")
         Dim iPlayer1 As Integer = getValueFromJSDataObject(jsonObj, "p1")
@@ -300,7 +300,7 @@ Partial Public Class gamescreen
         Return Nothing
     End Function
 
-    Public Function loadAcceptPlay(webui As WebUI, jsonObj) As Object
+    Public Function loadAcceptPlay(webui As WebUI, jsonObj As Object) As Object
         'Reset the computers play if the user accepts the play.
         Dim bNotSet As Boolean
         Dim iStage As Integer
@@ -348,7 +348,7 @@ Partial Public Class gamescreen
         Return Nothing
     End Function
 
-    Public Function loadDesignPlay(webui As WebUI, jsonObj) As Object
+    Public Function loadDesignPlay(webui As WebUI, jsonObj As Object) As Object
         Dim iTeam As Integer
         Dim strHTML As String
         Dim iPlayer As Integer
@@ -532,7 +532,7 @@ Partial Public Class gamescreen
         g_webUI.executeJavaScript(strScript)
     End Sub
 
-    Public Function loadShowStage(webui As WebUI, jsonObj) As Object
+    Public Function loadShowStage(webui As WebUI, jsonObj As Object) As Object
         Dim iStage As Integer
 
         iStage = getValueFromJSDataObject(jsonObj, "stage")
@@ -542,7 +542,7 @@ Partial Public Class gamescreen
         Return Nothing
     End Function
 
-    Public Function loadUpdateHandler(webui As WebUI, jsonObj) As Object
+    Public Function loadUpdateHandler(webui As WebUI, jsonObj As Object) As Object
         Dim iHandler As Integer
 
         iHandler = getValueFromJSDataObject(jsonObj, "handler")
@@ -552,7 +552,7 @@ Partial Public Class gamescreen
         Return Nothing
     End Function
 
-    Public Function loadUpdateTarget(webui As WebUI, jsonObj) As Object
+    Public Function loadUpdateTarget(webui As WebUI, jsonObj As Object) As Object
         Dim iTarget As Integer
 
         iTarget = getValueFromJSDataObject(jsonObj, "target")
@@ -561,7 +561,7 @@ Partial Public Class gamescreen
         Return Nothing
     End Function
 
-    Public Function loadUpdateSpot(webui As WebUI, jsonObj) As Object
+    Public Function loadUpdateSpot(webui As WebUI, jsonObj As Object) As Object
         Dim iSpot As Integer
         Dim iDesignPlayer As Integer
         Dim iCounter1 As Integer

@@ -211,7 +211,7 @@ Partial Public Class gamescreen
         AdjustEN = iAdjustedEN
     End Function
 
-    Public Function loadMakeSub(ByVal webui As WebUI, ByVal jsonObj) As Object
+    Public Function loadMakeSub(ByVal webui As WebUI, ByVal jsonObj As Object) As Object
         Dim I As Integer
         Dim iSubTeam As Integer
         Dim iSubOut As Integer
@@ -348,14 +348,14 @@ Partial Public Class gamescreen
     ''' Only changes the in-memory options. They reach gamesettings.db when the game is left through
     ''' loadKillGame.
     ''' </summary>
-    Public Function loadUpdateOptions(ByVal webui As WebUI, ByVal jsonObj) As Object
+    Public Function loadUpdateOptions(ByVal webui As WebUI, ByVal jsonObj As Object) As Object
         AutoSub = CBool(getValueFromJSDataObject(jsonObj, "b1"))
         PauseAtStops = CBool(getValueFromJSDataObject(jsonObj, "b2"))
         ShowHalf = CBool(getValueFromJSDataObject(jsonObj, "b3"))
         GameSounds = CBool(getValueFromJSDataObject(jsonObj, "b4"))
         Return Nothing
     End Function
-    Public Function loadKillGame(ByVal webui As WebUI, ByVal jsonObj) As Object
+    Public Function loadKillGame(ByVal webui As WebUI, ByVal jsonObj As Object) As Object
         Dim mConString As String
         mConString = "Data Source=" & My.Application.Info.DirectoryPath & "/app/data/gamesettings.db"
         Dim mConnect As New SQLiteCommand With {

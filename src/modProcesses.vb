@@ -1,7 +1,7 @@
 Imports System.Data.SQLite
 
 Partial Module modProcesses
-    Private sTransaction As String
+    Friend sTransaction As String
     ''' <summary>
     ''' Returns True only when the current date's stage ran. Dates without a branch, and stages
     ''' skipped for the user, return False.

@@ -98,7 +98,7 @@ Public Class summerinvites
     End Function
 
     Function loadShowAvailable(webui As WebUI, jsonObj As Object)
-        Dim sb As New Text.StringBuilder
+        Dim sb As New System.Text.StringBuilder
         Dim d, i As Integer
         Dim bOK As Boolean
         Dim thisrating As String
@@ -154,7 +154,7 @@ Public Class summerinvites
 
 
     Function loadShowRoster(webui As WebUI, jsonObj As Object)
-        Dim stringb As New Text.StringBuilder
+        Dim stringb As New System.Text.StringBuilder
         Dim s As String
         Dim j, p As Integer
         stringb.Append("<thead><tr><th>Player</th></tr></thead>")
