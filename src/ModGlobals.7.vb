@@ -17,7 +17,7 @@ Partial Module ModGlobals
         Dim iTheyTrade4 As Integer
         Dim iTheyTrade5 As Integer
     End Structure
-    Public CardOrder() As Integer
+    Public CardOrder(1800) As Integer
 #Region "Public Functions"
     ''' <summary>
     ''' Picks a weighted random type from 1 to 23. Each type's weight is its threshold minus the

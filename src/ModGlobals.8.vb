@@ -128,9 +128,12 @@ Partial Module ModGlobals
     Private Function PickName(ByVal sKey As String, ByVal sUSKey As String) As String
         If mNames Is Nothing Then
             Dim dNames As New Dictionary(Of String, List(Of String))(StringComparer.OrdinalIgnoreCase)
-            For Each row In g_playercreationDB.loadDataListSQL("SELECT Country, Gender, FirstName, LastName FROM Names")
-                AddName(dNames, "F|" & CStr(row("Country")) & "|" & CStr(row("Gender")), row("FirstName"))
-                AddName(dNames, "L|" & CStr(row("Country")), row("LastName"))
+            For Each row In g_playercreationDB.loadDataListSQL("SELECT Country, Gender, NameType, Name FROM Names")
+                If CStr(row("NameType")) = "F" Then
+                    AddName(dNames, "F|" & CStr(row("Country")) & "|" & CStr(row("Gender")), row("Name"))
+                Else
+                    AddName(dNames, "L|" & CStr(row("Country")), row("Name"))
+                End If
             Next
             mNames = dNames
         End If

@@ -2,7 +2,7 @@
 ''' The program's start: creates the application state and the page host, then shows the splash page
 ''' and runs the host on to the main menu, which checks Steam ownership or the licence.
 ''' </summary>
-Public Module ModMain
+Partial Public Module ModMain
 
     Public Sub Main()
         Dim app As New MyState()

@@ -39,6 +39,10 @@ Public Class boxscore
 
     End Sub
 
+    Public Sub OnShowFromLink(webui As WebUI, activePageHandler As IPageHandler, queryStringParams As Dictionary(Of String, Object))
+        g_SelectedBox = CStr(queryStringParams("boxscoreID"))
+    End Sub
+
     ''' <summary>
     ''' Builds the whole page in order: find the game, render the banner and info boxes, group
     ''' players by side, sort the bench, then emit the visitor and home tables.

@@ -81,4 +81,8 @@ Public Class clsTeamRecordInd
         Row(sRecord).Home = iHome
     End Sub
 
+    Public Function GetRecordNames() As String()
+        GetRecordNames = mRows.Keys.ToArray()
+    End Function
+
 End Class

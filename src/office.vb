@@ -332,9 +332,9 @@ Public Class office
             If ModGlobals.League.GetFTPSite = "none" Then
                 ModGlobals.g_webUI.executeJavaScript("_e.include.msgbox2Toast('Since you are providing your files offline be sure to send the commissioner the .coa file for your coach in addition to your export file(s)')")
             Else
-                ' The coach file is "First Last.coa" in the save folder from GetSaveName(0), and
+                ' The coach file is "First_Last.coa" in the save folder from GetSaveName(0), and
                 ' it is uploaded under the same file name.
-                modMultiplayer.UploadGameFiles(ModGlobals.League.GetSaveName(0) & "\" & ModGlobals.NonPlayerList(ModGlobals.UserLoaded).GetFirstName & " " & ModGlobals.NonPlayerList(ModGlobals.UserLoaded).GetLastName & ".coa", ModGlobals.NonPlayerList(ModGlobals.UserLoaded).GetFirstName & " " & ModGlobals.NonPlayerList(ModGlobals.UserLoaded).GetLastName & ".coa", 3)
+                modMultiplayer.UploadGameFiles(ModGlobals.League.GetSaveName(0) & "\" & ModGlobals.NonPlayerList(ModGlobals.UserLoaded).GetFirstName & "_" & ModGlobals.NonPlayerList(ModGlobals.UserLoaded).GetLastName & ".coa", ModGlobals.NonPlayerList(ModGlobals.UserLoaded).GetFirstName & "_" & ModGlobals.NonPlayerList(ModGlobals.UserLoaded).GetLastName & ".coa", 3)
             End If
         End If
         Return Nothing

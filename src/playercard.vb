@@ -15,6 +15,8 @@ Partial Public Class playercard
     Dim sColor6 As String
 
     Public Sub OnShowFromLink(webui As WebUI, activePageHandler As IPageHandler, quueryStringParams As Dictionary(Of String, Object))
+        g_SelectedPID = CInt(quueryStringParams("playerID"))
+        If UseCardOrder Then CardLocation = Array.IndexOf(CardOrder, g_SelectedPID)
     End Sub
     Public Sub OnHostPageLoad(webui As WebUI, activePageHandler As IPageHandler)
     End Sub

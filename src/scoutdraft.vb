@@ -385,6 +385,7 @@ Public Class scoutdraft : Inherits BasePageHandler : Implements ElectricUI.ICust
         Dim iMode As Integer
 
         iMode = getValueFromJSDataObject(jsonObj, "viewoption")
+        CollegeView = iMode
 
         ' iMode 0 is the draft pool, 1000 is the watch list, and any other value is a college
         ' TeamID. These match the data-value items built in getViewTeams.

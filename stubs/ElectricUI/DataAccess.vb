@@ -16,11 +16,12 @@ Namespace ElectricUI.Au.DataAccess
 
         Private ReadOnly mPath As String
         Private mConn As SQLiteConnection
+        Private ReadOnly mLock As New Object
 
         ''' <summary>Opens the database file (read-write; the two flags are accepted and not needed here).</summary>
         Public Sub New(path As String, Optional a As Boolean = False, Optional b As Boolean = False)
             mPath = LocalPath(path)
-            mConn = New SQLiteConnection("Data Source=" & mPath & ";Default Timeout=30")
+            mConn = New SQLiteConnection(New SQLiteConnectionStringBuilder With {.DataSource = mPath}.ConnectionString)
             mConn.Open()
             Using cmd As New SQLiteCommand("PRAGMA busy_timeout=30000", mConn)
                 cmd.ExecuteNonQuery()
@@ -36,6 +37,7 @@ Namespace ElectricUI.Au.DataAccess
         ''' <summary>One dictionary per row, keyed by column name or alias; NULL is DBNull.Value.</summary>
         Public Function loadDataListSQL(sql As String) As List(Of Dictionary(Of String, Object))
             Dim rows As New List(Of Dictionary(Of String, Object))
+            SyncLock mLock
             Using cmd As New SQLiteCommand(sql, mConn)
                 Using rd = cmd.ExecuteReader()
                     While rd.Read()
@@ -47,6 +49,7 @@ Namespace ElectricUI.Au.DataAccess
                     End While
                 End Using
             End Using
+            End SyncLock
             Return rows
         End Function
 
@@ -79,6 +82,7 @@ Namespace ElectricUI.Au.DataAccess
         End Sub
 
         Private Function Run(sql As String, params As List(Of insertParameterSQLite)) As Integer
+            SyncLock mLock
             Using cmd As New SQLiteCommand(sql, mConn)
                 If params IsNot Nothing Then
                     Dim last As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
@@ -91,6 +95,7 @@ Namespace ElectricUI.Au.DataAccess
                 End If
                 Return cmd.ExecuteNonQuery()
             End Using
+            End SyncLock
         End Function
 
         ''' <summary>The native library does not see MONO_IOMAP: turn backslashes into this system's separator.</summary>

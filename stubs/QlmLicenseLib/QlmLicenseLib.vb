@@ -4,8 +4,6 @@ Namespace QlmLicenseLib
 
     Public Enum ELicenseBinding
         UserDefined = 0
-        ComputerName = 1
-        MacAddress = 2
     End Enum
 
     Public Class QlmLicense

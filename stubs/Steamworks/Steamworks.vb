@@ -3,7 +3,7 @@
 Namespace Steamworks
 
     Public Structure AppId_t
-        Public m_AppId As UInteger
+        Private ReadOnly m_AppId As UInteger
         Public Sub New(value As UInteger)
             m_AppId = value
         End Sub
