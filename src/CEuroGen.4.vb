@@ -5,7 +5,7 @@ Partial Public Class CEuroGen
     ''' <summary>
     ''' The parameter shadows the class field of the same name, so the field is not read here.
     ''' </summary>
-    Private Sub SetPlayStyle(oPlayer As clsPlayer, iSourceChosen As Integer)
+    Friend Sub SetPlayStyle(oPlayer As clsPlayer, iSourceChosen As Integer)
 
 
         Dim iPos As Integer, dMinPercent As Double, dOtherMinPercent As Double, dShotAdj As Double

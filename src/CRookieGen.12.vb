@@ -224,7 +224,7 @@ Partial Public Class CRookieGen
         End With
     End Sub
 
-    Private Sub SetInitialDLRatings(oPlayer As clsPlayer)
+    Friend Sub SetInitialDLRatings(oPlayer As clsPlayer)
         Dim Chance, Adjust, x As Integer
         Dim adjustments(2) As Double
         Dim Credits As Integer

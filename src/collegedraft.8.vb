@@ -5,6 +5,17 @@ Partial Public Class collegedraft
     Implements ICustomPageBackground
 
     ''' <summary>
+    ''' Team list the show board cycles through (abbreviations sorted, "JPs" last with ID 0), the
+    ''' ticker lines by pick + 1, each team's own round-one slot, and the 64 best prospects' IDs.
+    ''' </summary>
+    Dim sShowTeams() As String
+    Dim iShowTeamIDs() As Integer
+    Dim TickerList3(65) As String
+    Dim TickerList4(65) As String
+    Dim iOrigTeamPicks(33) As Integer
+    Dim PickValue(64) As Integer
+
+    ''' <summary>
     ''' A prospect as the draft sees him, copied from PlayerList in OnLoadEnd.
     ''' </summary>
     Structure typPlayer

@@ -90,7 +90,14 @@ Public Class create
 		' SetupTeams reads the CV_ values set above, and at its end it writes League.TotalOIDs. So
 		' League must already exist and these globals must be assigned before this call.
 		SetupTeams()
+		SetupLeagueSettings()
+	End Sub
 
+	''' <summary>
+	''' The quick start's league settings, read from the CV_ values (create3 gives them to a custom
+	''' league); League and the team lists must exist.
+	''' </summary>
+	Friend Sub SetupLeagueSettings()
 		CV_RandomOwner = True
 		CV_RandomPotential = True
 

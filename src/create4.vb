@@ -413,7 +413,7 @@ Partial Public Class create4
         Dim teamid As Integer
 
         ' An empty team selection is stored as 0, the no-team value.
-        If ElectricUI.HelperLib.getValueFromJSDataObject(jsonObj, "i3") = "" Then
+        If CStr(ElectricUI.HelperLib.getValueFromJSDataObject(jsonObj, "i3")) = "" Then
             teamid = 0
         Else
             teamid = ElectricUI.HelperLib.getValueFromJSDataObject(jsonObj, "i3")

@@ -57,7 +57,7 @@ Partial Public Class gamescreen
             ReDim DefenseLocation2(16)
         End Sub
     End Structure
-    
+
     Private Structure typTeam
         Dim TeamID As Integer
         Dim CityName As String
@@ -133,7 +133,7 @@ Partial Public Class gamescreen
             ReDim DepthChart(20)
         End Sub
     End Structure
-    
+
     Private Structure typStats
         Dim PlayerID As Integer
         Dim PlayerName As String
@@ -173,7 +173,7 @@ Partial Public Class gamescreen
             ReDim FGLocM(16)
         End Sub
     End Structure
-    
+
     Private Structure typCoach
         Dim TeamID As Integer
         Dim CoachName As String
@@ -260,7 +260,7 @@ Partial Public Class gamescreen
         Dim Rating_Credits As Integer
         Dim Used As Boolean
     End Structure
-    
+
     Private Structure typPossession
         Dim DefenseSet As Integer
         Dim DefensePressure As Integer
@@ -285,8 +285,7 @@ Partial Public Class gamescreen
         Dim SecondChance As Boolean
         Dim MadeRightPass As Boolean
     End Structure
-    
-    
+
     Private Structure typRef
         Dim RefID As Integer
         Dim RefName As String
@@ -298,6 +297,8 @@ Partial Public Class gamescreen
         Dim VisitorTimesWorked As Integer
         Dim HomeTechs As Integer
         Dim VisitorTechs As Integer
+    End Structure
+
     ''' <summary>
     ''' Page state: FastForward skips the animation, AutoSub lets the CPU substitute for a human
     ''' side, GameSimSpeed (1-11) sets the frames per move, PauseAtStops halts play at dead balls.

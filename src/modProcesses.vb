@@ -62,6 +62,7 @@ Partial Module modProcesses
             'SIGN FREE AGENTS
         ElseIf League.GameDate = 363 Then
             'AI OFFER SHEETS
+            fEndOfSeason.Initialize() : AdvanceDate(1) : lAdvanced = True
         ElseIf League.GameDate = 364 Then
             'CHANGE OWNER, STAFF, ETC
             Call OwnerChange()

@@ -41,7 +41,7 @@ Namespace ElectricUI.Au.DataAccess
             Using cmd As New SQLiteCommand(sql, mConn)
                 Using rd = cmd.ExecuteReader()
                     While rd.Read()
-                        Dim row As New Dictionary(Of String, Object)
+                        Dim row As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
                         For i = 0 To rd.FieldCount - 1
                             row(rd.GetName(i)) = rd.GetValue(i)
                         Next

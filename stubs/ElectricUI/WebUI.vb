@@ -29,6 +29,8 @@
 '   answer <path>             the next OS.promptForFile returns this path (none queued: "" = cancel)
 '   sleep <ms>                wait               ! <action>  run at once, while the running action goes on
 '   help                      this text          quit        exit (also at the end of input)
+'   dialog                    print the open WinForms dialog (MessageBox, MsgBox, file dialog); one is printed when it opens
+'   click <button text>       press that dialog's button   type <text>  fill its first text box (a file dialog's file name)
 Imports System.Collections.Specialized
 Imports System.Reflection
 Imports System.Text
@@ -43,7 +45,8 @@ Namespace ElectricUI
 
         Private Const Usage As String =
             "actions:  set <id> <value> | press <Name|n> | call <name> [json|text] | link <n> | links | go <page.html>" & vbLf &
-            "          show [#id] | modal <playerID> | close | answer <path> | sleep <ms> | ! <action> | help | quit"
+            "          show [#id] | modal <playerID> | close | answer <path> | sleep <ms> | ! <action> | help | quit" & vbLf &
+            "          dialog | click <button text> | type <text>   (for a WinForms dialog the program opens)"
         Private Shared ReadOnly VoidTags As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {
             "input", "img", "br", "hr", "meta", "link", "area", "base", "col", "embed", "source", "track", "wbr"}
         Private Shared ReadOnly TagRx As New Regex("<!--.*?-->|<(/?)([a-zA-Z][a-zA-Z0-9:-]*)((?:[^>""']|""[^""]*""|'[^']*')*)>", RegexOptions.Singleline)
@@ -183,6 +186,11 @@ Namespace ElectricUI
             Dim reader As New Thread(AddressOf ReadInput) With {.IsBackground = True}
             Dim dispatcher As New Thread(AddressOf Dispatch) With {.IsBackground = True}
             mUI.BeginInvoke(New Action(Sub() Navigate(firstPage, Nothing)))
+            ' Dialogs the program opens (MessageBox, MsgBox, file dialogs) are printed when they open and
+            ' answered with the dialog/click/type actions; the timer also ticks inside their modal loops.
+            Dim watch As New System.Windows.Forms.Timer With {.Interval = 200}
+            AddHandler watch.Tick, AddressOf WatchDialogs
+            watch.Start()
             reader.Start()
             dispatcher.Start()
             Print("(type help for the actions)")
@@ -278,11 +286,68 @@ Namespace ElectricUI
                         mAnswers.Enqueue(arg)
                     End SyncLock
                 Case "sleep" : Thread.Sleep(CInt(Val(arg)))
+                Case "dialog" : OnDialog(Sub(f) Print(DialogText(f)))
+                Case "click" : OnDialog(Sub(f) ClickButton(f, arg))
+                Case "type"
+                    OnDialog(Sub(f)
+                                 Dim box = AllControls(f).FirstOrDefault(Function(c) TypeOf c Is TextBox OrElse TypeOf c Is ComboBox)
+                                 If box Is Nothing Then Print("the dialog has no text box") Else box.Text = arg
+                             End Sub)
                 Case "quit"
                     Dim ui = mUI
                     If ui IsNot Nothing Then ui.BeginInvoke(New Action(Sub() Application.Exit()))
                 Case Else : Print("unknown action: " & line & vbLf & Usage)
             End Select
+        End Sub
+
+#End Region
+
+#Region "WinForms dialogs"
+
+        Private ReadOnly mSeenDialogs As New HashSet(Of Form)
+
+        Private Function OpenDialog() As Form
+            Return Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Visible AndAlso f.Modal)
+        End Function
+
+        Private Sub WatchDialogs(sender As Object, e As EventArgs)
+            Try
+                Dim f = OpenDialog()
+                If f IsNot Nothing AndAlso mSeenDialogs.Add(f) Then Print(DialogText(f))
+                mSeenDialogs.RemoveWhere(Function(d) d.IsDisposed OrElse Not d.Visible)
+            Catch ex As InvalidOperationException
+                ' The open forms changed while being read; the next tick looks again.
+            End Try
+        End Sub
+
+        Private Sub OnDialog(a As Action(Of Form))
+            Dim ui = mUI
+            If ui Is Nothing Then Print("no dialog is open") : Return
+            ui.BeginInvoke(New Action(Sub()
+                                          Dim f = OpenDialog()
+                                          If f Is Nothing Then Print("no dialog is open") Else a(f)
+                                      End Sub))
+        End Sub
+
+        Private Shared Function AllControls(c As Control) As IEnumerable(Of Control)
+            Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(AllControls(x)))
+        End Function
+
+        Private Shared Function DialogText(f As Form) As String
+            Dim sb As New StringBuilder("dialog [" & f.Text & "]")
+            ' Mono's message box paints its text instead of holding it in a label.
+            Dim msg = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+            If msg IsNot Nothing Then sb.Append(vbLf & "  " & CStr(msg.GetValue(f)))
+            For Each c In AllControls(f).Where(Function(x) x.Visible AndAlso x.Text <> "" AndAlso Not TypeOf x Is Button)
+                sb.Append(vbLf & "  " & c.Text)
+            Next
+            Dim buttons = AllControls(f).OfType(Of Button)().Where(Function(b) b.Visible).Select(Function(b) "[" & b.Text.Replace("&", "") & "]")
+            Return sb.Append(vbLf & "  buttons: " & String.Join(" ", buttons)).ToString()
+        End Function
+
+        Private Sub ClickButton(f As Form, text As String)
+            Dim b = AllControls(f).OfType(Of Button)().FirstOrDefault(Function(x) x.Visible AndAlso x.Text.Replace("&", "").Equals(text, StringComparison.OrdinalIgnoreCase))
+            If b Is Nothing Then Print("the dialog has no button " & text) Else b.PerformClick()
         End Sub
 
 #End Region
