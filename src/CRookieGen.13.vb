@@ -47,7 +47,8 @@ Partial Public Class CRookieGen
 
     ''' <summary>
     ''' A development-league player (as CEuroGen.CreateEuro makes European ones): American, 22 to
-    ''' 30, built by the DL generators of his position, on team iTeam (0 a free agent). His credit
+    ''' 30, built by the DL generators of his position, on team iTeam (0 a free agent), with his
+    ''' stat rows. His credit
     ''' budget is 400 to 900, up to iOverall percent more.
     ''' </summary>
     Public Sub CreateDL(ByVal iPos As Integer, ByVal iOverall As Integer, ByVal iTeam As Integer, ByVal iCountry As Integer, ByVal bInitCreate As Boolean)
@@ -119,6 +120,9 @@ Partial Public Class CRookieGen
         End With
         PlayerList.Add(p)
         League.TotalPIDs += 1
+        CurrentStatsList.Add(New clsStat With {.PlayerID = p.PlayerID})
+        DLeagueStatsList.Add(New clsStat With {.PlayerID = p.PlayerID})
+        PlayoffStatsList.Add(New clsStat With {.PlayerID = p.PlayerID})
         If iTeam > 0 Then
             TeamList.Item(iTeam).NumPlayers += 1
             TeamList.Item(iTeam).SetCurrentPlayers(p.PlayerID, TeamList.Item(iTeam).NumPlayers)

@@ -68,7 +68,7 @@ Partial Public Class collegedraft
 
     ''' <summary>
     ''' One tick is one second of the pick clock. A computer team picks once its thinking time
-    ''' (iCPUPickTime) has passed; a human team whose clock runs out gets the computer's choice.
+    ''' (iCPUPickTime) has passed; for a human team the clock stops at 0:00 and waits for his pick.
     ''' </summary>
     Private Sub OnDraftClockTimerEvent(ByVal source As Object, ByVal e As Timers.ElapsedEventArgs)
         Dim sClock As String
@@ -88,7 +88,7 @@ Partial Public Class collegedraft
         g_webUI.html("#displayboardclock", sClock, False)
         g_webUI.html("#displaybottomclock", sClock, False)
 
-        If (Not bHumanTeam(intOrder(intPick)) And iRoundTime - intQSeconds >= iCPUPickTime) Or intQSeconds = 0 Then
+        If Not bHumanTeam(intOrder(intPick)) And (iRoundTime - intQSeconds >= iCPUPickTime Or intQSeconds = 0) And Not bCPUFinish And Not bSkipping Then
             intPlayerChosen = CInt(iCPUPick)
             SelectPlayer()
         End If

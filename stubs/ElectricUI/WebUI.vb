@@ -261,6 +261,8 @@ Namespace ElectricUI
                     Exit Do
                 End If
             Loop
+            ' A dialog open at the end of the input is printed before the host exits.
+            runOnUIThread(Sub() WatchDialogs(Nothing, EventArgs.Empty))
             Dim ui = mUI
             If ui IsNot Nothing Then ui.BeginInvoke(New Action(Sub() Application.Exit()))
         End Sub
@@ -759,9 +761,10 @@ Namespace ElectricUI
             Public Text As String
         End Class
 
-        Private Shared Function Tokenize(doc As String) As List(Of TagInfo)
+        Private Shared Function Tokenize(doc As String, Optional start As Integer = 0, Optional untilClosed As Boolean = False) As List(Of TagInfo)
             Dim list As New List(Of TagInfo)
-            Dim m = TagRx.Match(doc)
+            Dim depth As Integer
+            Dim m = TagRx.Match(doc, start)
             Do While m.Success
                 If m.Groups(2).Success Then
                     Dim t As New TagInfo With {.Name = m.Groups(2).Value.ToLowerInvariant(), .StartPos = m.Index, .EndPos = m.Index + m.Length,
@@ -771,6 +774,12 @@ Namespace ElectricUI
                         If Not t.Attrs.ContainsKey(a.Groups(1).Value) Then t.Attrs(a.Groups(1).Value) = Net.WebUtility.HtmlDecode(v)
                     Next
                     list.Add(t)
+                    If untilClosed AndAlso t.Name = list(0).Name AndAlso Not t.SelfClosing AndAlso Not VoidTags.Contains(t.Name) Then
+                        depth += If(t.Closing, -1, 1)
+                        If depth <= 0 Then Exit Do
+                    ElseIf untilClosed AndAlso list.Count = 1 Then
+                        Exit Do
+                    End If
                     If Not t.Closing AndAlso (t.Name = "script" OrElse t.Name = "style") Then
                         Dim e = doc.IndexOf("</" & t.Name, t.EndPos, StringComparison.OrdinalIgnoreCase)
                         If e < 0 Then Exit Do
@@ -801,22 +810,27 @@ Namespace ElectricUI
             Return -1
         End Function
 
+        ' Finds the element's start tag by its id, then walks the tags after it only as far as its end tag,
+        ' so that writing into a large page does not read the whole page.
         Private Shared Function Replace(ByRef doc As String, id As String, content As String, append As Boolean) As Boolean
-            Dim tags = Tokenize(doc)
-            For i = 0 To tags.Count - 1
-                Dim v As String = Nothing
-                If tags(i).Closing OrElse Not tags(i).Attrs.TryGetValue("id", v) OrElse v <> id Then Continue For
-                Dim c = CloseOf(tags, i)
-                If c < 0 Then
-                    If VoidTags.Contains(tags(i).Name) Then Return True
-                    doc = doc.Insert(tags(i).EndPos, content)
-                ElseIf append Then
-                    doc = doc.Insert(tags(c).StartPos, content)
-                Else
-                    doc = doc.Substring(0, tags(i).EndPos) & content & doc.Substring(tags(c).StartPos)
+            Dim idRx As New Regex("<[a-zA-Z][^<>]*?\sid\s*=\s*(""" & Regex.Escape(id) & """|'" & Regex.Escape(id) & "'|" & Regex.Escape(id) & "(?=[\s/>]))")
+            Dim m = idRx.Match(doc)
+            Do While m.Success
+                Dim tags = Tokenize(doc, m.Index, True)
+                If tags.Count > 0 AndAlso tags(0).Attrs.ContainsKey("id") AndAlso tags(0).Attrs("id") = id Then
+                    Dim c = CloseOf(tags, 0)
+                    If c < 0 Then
+                        If VoidTags.Contains(tags(0).Name) Then Return True
+                        doc = doc.Insert(tags(0).EndPos, content)
+                    ElseIf append Then
+                        doc = doc.Insert(tags(c).StartPos, content)
+                    Else
+                        doc = doc.Substring(0, tags(0).EndPos) & content & doc.Substring(tags(c).StartPos)
+                    End If
+                    Return True
                 End If
-                Return True
-            Next
+                m = m.NextMatch()
+            Loop
             Return False
         End Function
 

@@ -1,16 +1,21 @@
-Imports QlmLicenseLib
-
-''' <summary>The start: the licence check stays in force.</summary>
+''' <summary>The start: splash, then the main menu, whose licence check refuses and says why.</summary>
 Public Class StartTests
 
     <Fact>
-    Public Sub LicenceCheckRefusesAndSaysWhy()
-        Dim settings = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "licence-settings.xml")
-        Dim lv As New QLM.LicenseValidator(settings)
-        Dim changed As Boolean, err As String = ""
-        Assert.False(lv.ValidateLicenseAtStartup(CType(0, ELicenseBinding), changed, err))
-        Assert.NotEqual("", err)
-        Assert.False(lv.QlmLicenseObject.IsFeatureEnabledEx(0, 1))
+    Public Sub StartEndsAtTheLicenceCheckWithTheRefusalShown()
+        Dim psi As New Diagnostics.ProcessStartInfo("mono", "RALROLIX.exe") With {
+            .WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory, .UseShellExecute = False,
+            .RedirectStandardInput = True, .RedirectStandardOutput = True}
+        psi.EnvironmentVariables("MONO_IOMAP") = "all"
+        Using p = Diagnostics.Process.Start(psi)
+            p.StandardInput.Close()
+            Dim sOut As String = p.StandardOutput.ReadToEnd()
+            Assert.True(p.WaitForExit(60000))
+            Assert.Equal(0, p.ExitCode)
+            Assert.Contains("=== page splash.html", sOut)
+            Assert.Contains("dialog [QLM]", sOut)
+            Assert.Contains("Settings file not found", sOut)
+        End Using
     End Sub
 
 End Class
