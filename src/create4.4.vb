@@ -19,6 +19,8 @@ Partial Public Class create4
 
         ' Day 0 is the fantasy draft, which only a league with InitialDraft holds.
         If League.InitialDraft Then League.GameDate = 0 Else League.GameDate = 1
+        ' The league's folder and databases first: the roster moves and generators write to them.
+        modBinary.OpenLeagueFiles()
 
         LoadLists()
         LoadPlayers()

@@ -269,7 +269,7 @@ Module modBinary
     ''' Opens the save folder's career.pbb (g_gameDB), commish.coa (g_commishDB) and one
     ''' First_Last.coa per human staff member (g_ownerDB); a missing one is made from its template.
     ''' </summary>
-    Private Sub OpenLeagueFiles()
+    Friend Sub OpenLeagueFiles()
         Dim sFolder As String = SaveFolder()
         Dim sCoa As String
 

@@ -5,38 +5,11 @@
 <Collection("League")>
 Public Class CommishOfficeTests
 
-    Private Shared ReadOnly Saves As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "app", "disk", "saves")
-
-    ' Teams 1 and 2 (two players each, one game to play), a free agent, and the slots 33 to 64 the
-    ' site always writes.
+    ' TestLeague's league, with two players each on teams 1 and 2 and one game to play, and a
+    ' free agent; the site always writes the slots 33 to 64.
     Private Shared Sub MakeLeague(ByVal sName As String)
-        Dim oTeam As clsTeam, oPlayer As clsPlayer
-        If Directory.Exists(Path.Combine(Saves, sName)) Then Directory.Delete(Path.Combine(Saves, sName), True)
-        Directory.CreateDirectory(Path.Combine(Saves, sName))
-        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "app", "data", "career.db"), Path.Combine(Saves, sName, "career.pbb"))
-        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "app", "data", "user.db"), Path.Combine(Saves, sName, "commish.coa"))
-        g_gameDB = New ElectricUI.Au.DataAccess.SQLite(Path.Combine(Saves, sName, "career.pbb"))
-        g_commishDB = New ElectricUI.Au.DataAccess.SQLite(Path.Combine(Saves, sName, "commish.coa"))
-        g_ownerDB = New Dictionary(Of Short, ElectricUI.Au.DataAccess.SQLite)
-        League = New clsLeague
-        League.SetSaveName(sName, 0)
-        For i As Integer = 0 To 3
-            League.SetLeagueName("Test League " & i, i)
-        Next
-        League.NumTeams = 2 : League.GameDate = 150 : League.SeasonID = 2024 : League.IgnoreForeign = True
-        League.SetFTPSite("none") : League.SetFTPPath("LeagueFiles")
-        TeamList = New clsTeamList : PlayerList = New clsPlayerList : NonPlayerList = New clsNonPlayerList
-        CurrentStatsList = New clsStatsList : DLeagueStatsList = New clsStatsList : TeamStatsList = New clsTeamStatsList
-        TransactionList = New clsTransactionList : FAList = New clsFAList : InjuryList = New clsInjuryList
-        SuggestionList = New clsSuggestionList : RookieList = New clsRookieList : ScheduleList = New clsScheduleMasterList
-        For t As Integer = 1 To 64
-            oTeam = New clsTeam
-            oTeam.TeamID = t : oTeam.AffilID = If(t <= 32, 33, 0) : oTeam.ConferenceID = 1 : oTeam.DivisionID = 1
-            oTeam.SetCityName("City" & t) : oTeam.SetTeamName("Team" & t) : oTeam.SetTeamAbbrev("C" & t)
-            oTeam.SetArena("Arena" & t) : oTeam.SetOwnerName("Owner" & t)
-            TeamList.Add(oTeam)
-            TeamStatsList.Add(New clsTeamStat With {.TeamID = t})
-        Next
+        Dim oPlayer As clsPlayer
+        TestLeague.MakeLeague(sName)
         TeamList.Item(1).Wins = 3 : TeamList.Item(2).Losses = 3
         For p As Integer = 1 To 5
             oPlayer = New clsPlayer
