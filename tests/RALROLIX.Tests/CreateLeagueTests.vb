@@ -4,41 +4,11 @@ Imports ElectricUI.Au.DataAccess
 <Collection("League")>
 Public Class CreateLeagueTests
 
-    Private Shared ReadOnly Saves As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "app", "disk", "saves")
-
-    Private Shared Function Fields(ParamArray kv() As Object) As Dictionary(Of String, Object)
-        Dim d As New Dictionary(Of String, Object)
-        For i As Integer = 0 To kv.Length - 1 Step 2
-            d(CStr(kv(i))) = kv(i + 1)
-        Next
-        Return d
-    End Function
-
-    ''' <summary>Opens the shipped databases as mainmenu.OnLoadEnd does.</summary>
-    Private Shared Function Start() As WebUI
-        Dim sData As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "app", "data")
-        g_defaultDB = New SQLite(Path.Combine(sData, "default.db"), True, False)
-        g_playercreationDB = New SQLite(Path.Combine(sData, "playercreation.db"), True, False)
-        g_webUI = New WebUI()
-        Return g_webUI
-    End Function
-
-    Private Shared Sub RemoveSave(ByVal sName As String)
-        File.Delete(Path.Combine(Saves, sName & ".pbb"))
-        If Directory.Exists(Path.Combine(Saves, sName)) Then Directory.Delete(Path.Combine(Saves, sName), True)
-    End Sub
-
     <Fact>
     Public Sub QuickStartBuildsALeagueWithTheUsersJob()
-        Dim webui As WebUI = Start()
         Dim sName As String = "T" & Guid.NewGuid().ToString("N").Substring(0, 8)
         Try
-            Call New create().loadQuickStart(webui, Fields("s1", sName))
-            Dim oPersona As New create4
-            oPersona.loadSavePlayer(webui, Fields("st1", "Pat", "st2", "Doe", "st3", "pw", "i0", 1, "i1", 40, "i2", 1, "i3", 5,
-                "b1", False, "b2", True, "i4", 5, "i5", 5, "i6", 5, "i7", 5, "i8", 5, "i9", 5, "i10", 5, "i11", 5,
-                "i12", 50, "i13", 50, "i14", 50, "i15", 50, "i16", 50, "i17", 60, "i18", 60, "i19", 60, "i20", 60, "i21", 60))
-            oPersona.loadLeague(webui, Nothing)
+            QuickStartLeague(sName)
 
             Assert.True(File.Exists(Path.Combine(Saves, sName & ".pbb")))
             Assert.NotNull(g_gameDB)
@@ -72,7 +42,7 @@ Public Class CreateLeagueTests
 
     <Fact>
     Public Sub QuickStartRefusesAnAbbreviationInUse()
-        Dim webui As WebUI = Start()
+        Dim webui As WebUI = OpenShippedData()
         Dim sName As String = "D" & Guid.NewGuid().ToString("N").Substring(0, 8)
         Dim oOut As TextWriter = Console.Out
         Dim sw As New StringWriter

@@ -41,14 +41,6 @@ Public Class ExhibitionTests
         End Using
     End Sub
 
-    Private Shared Function Fields(ParamArray kv() As Object) As Dictionary(Of String, Object)
-        Dim d As New Dictionary(Of String, Object)
-        For i As Integer = 0 To kv.Length - 1 Step 2
-            d(CStr(kv(i))) = kv(i + 1)
-        Next
-        Return d
-    End Function
-
     ''' <summary>Runs handler calls with the console captured, so toasts can be seen.</summary>
     Private Shared Function Captured(a As Action) As String
         Dim oOut As TextWriter = Console.Out

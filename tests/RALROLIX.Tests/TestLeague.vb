@@ -102,4 +102,45 @@ Friend Module TestLeague
         ScheduleList(150).Add(New clsSchedule With {.GameNo = 1, .GameDate = 150, .Home = 1, .Visitor = 2})
     End Sub
 
+    ''' <summary>
+    ''' Opens the shipped databases as the main menu does, behind its licence check.
+    ''' </summary>
+    Friend Function OpenShippedData() As WebUI
+        Dim sData As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "app", "data")
+        g_defaultDB = New ElectricUI.Au.DataAccess.SQLite(Path.Combine(sData, "default.db"), True, False)
+        g_playercreationDB = New ElectricUI.Au.DataAccess.SQLite(Path.Combine(sData, "playercreation.db"), True, False)
+        g_webUI = New WebUI()
+        Return g_webUI
+    End Function
+
+    ''' <summary>
+    ''' A league made as a user makes one: the quick start through create and create4's functions
+    ''' (abbreviation sName, the user Pat Doe as head coach of team 5), ending at loadleague, which
+    ''' builds and loads the league.
+    ''' </summary>
+    Friend Function QuickStartLeague(ByVal sName As String) As WebUI
+        Dim webui As WebUI = OpenShippedData()
+        Call New create().loadQuickStart(webui, Fields("s1", sName))
+        Dim oPersona As New create4
+        oPersona.loadSavePlayer(webui, Fields("st1", "Pat", "st2", "Doe", "st3", "pw", "i0", 1, "i1", 40, "i2", 1, "i3", 5,
+            "b1", False, "b2", True, "i4", 5, "i5", 5, "i6", 5, "i7", 5, "i8", 5, "i9", 5, "i10", 5, "i11", 5,
+            "i12", 50, "i13", 50, "i14", 50, "i15", 50, "i16", 50, "i17", 60, "i18", 60, "i19", 60, "i20", 60, "i21", 60))
+        oPersona.loadLeague(webui, Nothing)
+        Return webui
+    End Function
+
+    ''' <summary>The JSON object a page's button sends: keys and values in turn.</summary>
+    Friend Function Fields(ParamArray kv() As Object) As Dictionary(Of String, Object)
+        Dim d As New Dictionary(Of String, Object)
+        For i As Integer = 0 To kv.Length - 1 Step 2
+            d(CStr(kv(i))) = kv(i + 1)
+        Next
+        Return d
+    End Function
+
+    Friend Sub RemoveSave(ByVal sName As String)
+        File.Delete(Path.Combine(Saves, sName & ".pbb"))
+        If Directory.Exists(Path.Combine(Saves, sName)) Then Directory.Delete(Path.Combine(Saves, sName), True)
+    End Sub
+
 End Module
