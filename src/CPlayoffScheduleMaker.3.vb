@@ -25,6 +25,7 @@ Partial Public Class CPlayoffScheduleMaker
             ' Only seeded teams are touched, and StillInPlayoffs on unseeded teams is left as
             ' found.
             For i = 1 To iNumT
+                TeamList(i).PlayoffWins = 0 : TeamList(i).PlayoffLosses = 0
                 ' A seed of 0 or below means the team did not qualify.
                 If TeamList(i).PlayoffSeed > 0 Then
                     TeamList(i).StillInPlayoffs = True

@@ -227,8 +227,9 @@ Public Class clsLeague
         JerseyPath = sJerseyPath
     End Sub
 
+    ''' <summary>The minimum salary for iIndex years of experience; slot 10 holds 10 years and more.</summary>
     Public Function GetLeagueMin(ByVal iIndex As Integer) As Integer
-        GetLeagueMin = LeagueMin(iIndex)
+        GetLeagueMin = LeagueMin(Math.Min(iIndex, 10))
     End Function
 
     Public Sub SetLeagueMin(ByVal iLeagueMin As Integer, ByVal iIndex As Integer)

@@ -219,7 +219,7 @@ Public Class coachFA
 
         ' With no slot chosen the level is 0, so no coach falls below it and every selected coach
         ' is shown as interested.
-        If getValueFromJSDataObject(jsonObj, "level", Nothing) = "" Then
+        If CStr(getValueFromJSDataObject(jsonObj, "level", Nothing)) = "" Then
             iLevel = 0
         Else
             iLevel = CInt(getValueFromJSDataObject(jsonObj, "level", Nothing))
@@ -309,7 +309,7 @@ Public Class coachFA
         intSelectedCoach = getValueFromJSDataObject(jsonObj, "npID", Nothing)
 
         ' Returns without leaving the page, so the user can pick a slot and try again.
-        If getValueFromJSDataObject(jsonObj, "level", Nothing) = "" Then
+        If CStr(getValueFromJSDataObject(jsonObj, "level", Nothing)) = "" Then
             g_webUI.executeJavaScript("_e.include.msgboxToast('You did not select the position to hire this coach for!')")
             Return Nothing
 

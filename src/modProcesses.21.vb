@@ -30,7 +30,8 @@ Partial Module modProcesses
     Public sDraftOrder_Sim(32) As String
 
     ''' <summary>
-    ''' Moves the date on by iDays, one day at a time. Reaching day 7 holds the rookie combine, day
+    ''' Moves the date on by iDays, one day at a time. Day 1 opens the year's draft pool (its Rookies
+    ''' rows), reaching day 7 holds the rookie combine, day
     ''' 27 recaps the summer league and day 120 opens the season (stats cleared, preview). Days
     ''' without a stage are passed over: 47 to 102 and 109 to 118. After day 365 the year starts
     ''' again at day 1.
@@ -44,6 +45,8 @@ Partial Module modProcesses
             If League.GameDate = 47 Then League.GameDate = 103
             If League.GameDate = 109 Then League.GameDate = 119
             Select Case League.GameDate
+                Case 1
+                    SetupRookieRows()
                 Case 7
                     GenerateRookieCombine()
                 Case 27
@@ -52,6 +55,34 @@ Partial Module modProcesses
                     StartNewSeason()
                     SeasonPreview()
             End Select
+        Next i
+    End Sub
+
+    ''' <summary>
+    ''' One Rookies row per prospect of the draft pool (TeamID 500), keyed by PlayerID: his credits
+    ''' and the scouts' word on his two best and two weakest skills. The combine (day 7) fills in
+    ''' its results.
+    ''' </summary>
+    Private Sub SetupRookieRows()
+        Dim sSkills() As String = {"scoring", "passing", "ball handling", "rebounding", "shot blocking", "stealing", "defense"}
+        Dim iOrder() As Integer
+        Dim params As List(Of ElectricUI.Au.DataAccess.insertParameterSQLite)
+        Dim i As Integer
+
+        g_gameDB.executeSQL("DELETE FROM Rookies")
+        For i = 1 To PlayerList.Count
+            With PlayerList.Item(i)
+                If .TeamID = 500 Then
+                    Dim iValue() As Integer = { .GetScoring(1), .GetPassing(1), .GetHandling(1), (.GetOReb(1) + .GetDReb(1)) \ 2, .GetBlock(1), .GetSteal(1), .GetDefender(1)}
+                    iOrder = Enumerable.Range(0, 7).OrderByDescending(Function(k) iValue(k)).ToArray()
+                    params = New List(Of ElectricUI.Au.DataAccess.insertParameterSQLite)
+                    params.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite With {.name = "@RookieID", .value = PlayerList.Item(i).PlayerID})
+                    params.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite With {.name = "@Credits", .value = PlayerList.Item(i).Credits})
+                    params.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite With {.name = "@Strengths", .value = "Shows good " & sSkills(iOrder(0)) & " and " & sSkills(iOrder(1)) & "."})
+                    params.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite With {.name = "@Weaknesses", .value = "Needs work on his " & sSkills(iOrder(6)) & " and " & sSkills(iOrder(5)) & "."})
+                    g_gameDB.preparedInsert("INSERT INTO Rookies (RookieID, Credits, Strengths, Weaknesses) VALUES (@RookieID, @Credits, @Strengths, @Weaknesses)", params, Nothing)
+                End If
+            End With
         Next i
     End Sub
 
