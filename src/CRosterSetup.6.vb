@@ -9,8 +9,9 @@ Partial Public Class CRosterSetup
 
     ''' <summary>
     ''' Sets up one team: a computer-run team (or every team with AutoManage) first makes its
-    ''' roster moves unless bSkipMoves, then the depth chart is rebuilt from the best available
-    ''' players, written with UpdateTeam, and the substitution matrix follows.
+    ''' roster moves unless bSkipMoves or its roster is over the limit of 15 (the offseason's, which
+    ''' FixRosters trims), then the depth chart is rebuilt from the best available players, written
+    ''' with UpdateTeam, and the substitution matrix follows.
     ''' </summary>
     Public Sub Initialize(ByRef intTeam As Integer, ByVal bSkipMoves As Boolean)
         Dim bHuman As Boolean
@@ -24,7 +25,7 @@ Partial Public Class CRosterSetup
         End If
 
         LoadPlayers(intTeam)
-        If Not bSkipMoves And (Not bHuman Or League.AutoManage) Then
+        If Not bSkipMoves And (Not bHuman Or League.AutoManage) And TeamList.Item(intTeam).NumPlayers <= 15 Then
             ComputerMoves(intTeam)
             LoadPlayers(intTeam)
         End If

@@ -154,7 +154,9 @@ Partial Module modProcesses
     ''' Contracts that ran out at the season's end make their players free agents. Options on the
     ''' coming season are settled: a player (1) or early-termination (3) option is declined when he
     ''' is worth a tenth more than it pays; a team option (2) of a computer-run team is declined
-    ''' when he is worth under nine tenths of it. Human teams decide their own team options.
+    ''' when he is worth under nine tenths of it. Human teams decide their own team options. The
+    ''' league's players go to free agency (DeclinePlayer); the development and European clubs'
+    ''' players are simply let go.
     ''' </summary>
     Public Sub ContractDecisions()
         Dim i As Integer
@@ -176,10 +178,40 @@ Partial Module modProcesses
                         End If
                         .SetOptionType(0, 1)
                     End If
-                    If bLeave Then DeclinePlayer(.PlayerID)
+                    If bLeave Then
+                        If .TeamID <= League.NumTeams Then DeclinePlayer(.PlayerID) Else ReleasePlayer(.PlayerID)
+                    End If
                 End If
             End With
         Next i
+    End Sub
+
+    Private Sub ReleasePlayer(ByVal iPID As Integer)
+        Dim b As Integer, c As Integer
+
+        With PlayerList.Item(iPID)
+            For b = 1 To 20
+                If TeamList.Item(.TeamID).GetCurrentPlayers(b) = iPID Then
+                    For c = b To 19
+                        TeamList.Item(.TeamID).SetCurrentPlayers(TeamList.Item(.TeamID).GetCurrentPlayers(c + 1), c)
+                    Next c
+                    TeamList.Item(.TeamID).SetCurrentPlayers(0, 20)
+                    TeamList.Item(.TeamID).NumPlayers -= 1
+                    Exit For
+                End If
+            Next b
+            For b = 1 To 15
+                If TeamList.Item(.TeamID).GetDepthChart(b) = iPID Then TeamList.Item(.TeamID).SetDepthChart(0, b)
+            Next b
+            TeamList.Item(.TeamID).TeamSalary -= .GetContractYear(1)
+            .LastTeamID = .TeamID
+            .TeamID = 0
+            .ContractYears = 0
+            For b = 1 To 7
+                .SetContractYear(0, b)
+                .SetOptionType(0, b)
+            Next b
+        End With
     End Sub
 
     ''' <summary>

@@ -292,7 +292,7 @@ Namespace ElectricUI
                 Case "click" : OnDialog(Sub(f) ClickButton(f, arg))
                 Case "type"
                     OnDialog(Sub(f)
-                                 Dim box = AllControls(f).FirstOrDefault(Function(c) TypeOf c Is TextBox OrElse TypeOf c Is ComboBox)
+                                 Dim box = AllControls(f).FirstOrDefault(Function(c) TypeOf c Is TextBox OrElse (TypeOf c Is ComboBox AndAlso DirectCast(c, ComboBox).DropDownStyle <> ComboBoxStyle.DropDownList))
                                  If box Is Nothing Then Print("the dialog has no text box") Else box.Text = arg
                              End Sub)
                 Case "quit"

@@ -1,7 +1,9 @@
+Imports System.Windows.Forms
+
 ''' <summary>
 ''' Saving a league with modBinary's StoreBinary and loading it back with CleanStructure and
 ''' LoadGameBinary, on TestLeague's league (the quick start cannot build one yet); Save As's check
-''' of the name.
+''' of the name; Continue and restoring a backup, on a quick-start league.
 ''' </summary>
 <Collection("League")>
 Public Class SaveLoadTests
@@ -50,6 +52,80 @@ Public Class SaveLoadTests
             File.Delete(sAgain)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub ContinueBringsBackTheLeagueSavedUnderANewName()
+        Dim sName As String = "CQ" & Guid.NewGuid().ToString("N").Substring(0, 8), sNew As String = "CN" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim sSaved As String = Path.Combine(Saves, sNew & "_mem.pbb"), sLoaded As String = Path.Combine(Saves, sNew & "_again.pbb")
+        Dim oLast As Object = LastSave()
+        Dim webui As WebUI = QuickStartLeague(sName)
+        Try
+            League.GameDate += 1
+            webui.Execute("call doSave " & sNew)
+            StoreBinary(sSaved)
+            Call New mainmenu().loadContinueGame(webui, Fields())
+
+            Assert.Equal(sNew, League.GetSaveName(0))
+            Assert.Contains("=== page office.html", webui.Execute("show"))
+            Assert.Equal("Pat", NonPlayerList.Item(UserLoaded).GetFirstName)
+            StoreBinary(sLoaded)
+            Assert.Equal(File.ReadAllBytes(sSaved), File.ReadAllBytes(sLoaded))
+        Finally
+            LastSave(oLast)
+            File.Delete(sSaved) : File.Delete(sLoaded)
+            RemoveSave(sName) : RemoveSave(sNew)
+            Directory.Delete(Path.Combine(Saves, "backups", sNew), True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RestoringABackupBringsBackTheBackedUpLeague()
+        Dim sName As String = "RQ" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim sFirst As String = Path.Combine(Saves, sName & "_first.pbb"), sLoaded As String = Path.Combine(Saves, sName & "_again.pbb")
+        Dim oLast As Object = LastSave()
+        Dim webui As WebUI = QuickStartLeague(sName)
+        ' The file dialog is answered from a timer, which ticks inside the dialog's loop.
+        Dim oTimer As New Timer With {.Interval = 200}
+        AddHandler oTimer.Tick, Sub()
+                                    Dim f As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(x) x.Visible AndAlso x.Modal)
+                                    If f Is Nothing Then Return
+                                    oTimer.Stop()
+                                    Controls(f).OfType(Of ComboBox)().First(Function(c) c.DropDownStyle <> ComboBoxStyle.DropDownList).Text = Path.Combine(Saves, "backups", sName, sName & ".pbb")
+                                    Controls(f).OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Open").PerformClick()
+                                End Sub
+        Try
+            webui.Execute("call doSave " & sName)
+            File.Copy(Path.Combine(Saves, sName & ".pbb"), sFirst)
+            League.GameDate += 1
+            webui.Execute("call doSave " & sName)
+            oTimer.Start()
+            Call New mainmenu().loadRestore(webui, Fields())
+            Call New mainmenu().loadContinueGame(webui, Fields())
+
+            Assert.Equal(sName, League.GetSaveName(0))
+            StoreBinary(sLoaded)
+            Assert.Equal(File.ReadAllBytes(sFirst), File.ReadAllBytes(sLoaded))
+        Finally
+            oTimer.Stop()
+            LastSave(oLast)
+            File.Delete(sFirst) : File.Delete(sLoaded)
+            RemoveSave(sName)
+            Directory.Delete(Path.Combine(Saves, "backups", sName), True)
+        End Try
+    End Sub
+
+    ''' <summary>The Settings table's LastSave; given a value, it is written back.</summary>
+    Private Shared Function LastSave(Optional ByVal oValue As Object = Nothing) As Object
+        Using db As New ElectricUI.Au.DataAccess.SQLite(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "app", "data", "gamesettings.db"))
+            If oValue Is Nothing Then Return db.loadDataListSQL("SELECT LastSave FROM Settings").First()("LastSave")
+            db.executeSQL("UPDATE Settings SET LastSave = @p", New List(Of ElectricUI.Au.DataAccess.insertParameterSQLite) From {New ElectricUI.Au.DataAccess.insertParameterSQLite With {.name = "@p", .value = oValue}})
+            Return Nothing
+        End Using
+    End Function
+
+    Private Shared Function Controls(ByVal c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(Controls(x)))
+    End Function
 
     <Fact>
     Public Sub SaveAsRefusesAnEmptyName()
