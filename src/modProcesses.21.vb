@@ -52,8 +52,9 @@ Partial Module modProcesses
                 Case 27
                     SummerLeagueRecap()
                 Case 120
-                    StartNewSeason()
+                    ' The preview reads last season's numbers, so it comes before they are reset.
                     SeasonPreview()
+                    StartNewSeason()
             End Select
         Next i
     End Sub

@@ -1,3 +1,7 @@
+Imports System.Text.RegularExpressions
+Imports System.Threading
+Imports System.Threading.Tasks
+
 ''' <summary>
 ''' A game simulated through CSimEngine as dayschedule's RunSim drives it, on TestLeague's league
 ''' (the quick start cannot build one yet): team 2 at team 1 on day 150.
@@ -69,6 +73,112 @@ Public Class EngineTests
         PlayerList.Item(1).InjuryID = 1
         SimulateTheDaysGame()
         Assert.Equal(0, BoxScore(1).Single(Function(s) s.PlayerID = 1).Minutes)
+    End Sub
+
+    ''' <summary>
+    ''' The user's game of the quick-start league's opening day (day 120, reached as InfoLeague
+    ''' reaches it; the day's other games are simulated first in the same way) played live as a user
+    ''' plays it: the day schedule's sim stops at it, Play 2D with his side under his control, the
+    ''' starting lineups, then the game page's controls, fast forward to the end and leave. The
+    ''' result is kept: schedule, records, stats and the box score page.
+    ''' </summary>
+    <Fact>
+    Public Sub AGamePlayedLiveFromTheDayScheduleIsKept()
+        Dim sName As String = "LV" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim webui As WebUI = QuickStartLeague(sName)
+        Dim Act = Function(s As String) As String
+                      Dim sOut As String = webui.Execute(s)
+                      Assert.False(Regex.IsMatch(sOut, "^(error|note:|no function|no button|unknown action|cannot open)", RegexOptions.Multiline), s & vbLf & sOut)
+                      Return sOut
+                  End Function
+        Try
+            Dim iUser As Integer = UserLoaded
+            ExamineStaffBudget()
+            Act("go setupschedule.html") : Act("press Default")
+            UserLoaded = 0 : League.GameDate = 106
+            AdvanceClick(webui) : AdvanceClick(webui)
+            UserLoaded = iUser : League.GameDate = 119
+            AdvanceDate(1)
+            Dim iTeam As Integer = NonPlayerList.Item(iUser).TeamID
+            Dim lDay = Enumerable.Range(1, ScheduleList(120).Count).Select(Function(i) ScheduleList(120).Item(i)).ToList()
+            Dim oGame As clsSchedule = lDay.Single(Function(g) g.Home = iTeam Or g.Visitor = iTeam)
+            For Each g As clsSchedule In lDay.Where(Function(x) x IsNot oGame)
+                g_iProgress = 0 : GamePlayedID = g.GameNo
+                Call New CSimEngine With {.HomeID = g.Home, .VisitorID = g.Visitor, .GameType = GameTypes.PostSeason}.Initialize()
+            Next
+            Dim iSide As Integer = If(oGame.Home = iTeam, 0, 1), sSide As String = If(iSide = 0, "h", "v")
+
+            Act("go dayschedule.html") : Act("set iLG 1") : Act("set iDate 120") : Act("press DisplayDay")
+            Assert.Contains("vbPrepGame(", Act("press SimDays"))
+            Act(If(iSide = 0, "set iHctrl 1", "set iActrl 1"))
+            Assert.Contains("=== page startinglineups.html", Act("press Play2D"))
+            Assert.Contains("=== page gamescreen.html", Act("press TipOff"))
+            Act("set stratdisplayteam " & iSide) : Act("set iSpeed 11") : Act("press ChangeSpeed")
+            Act("call loadUpdateOptions {""b1"":false,""b2"":true,""b3"":false,""b4"":false}")
+            Assert.Contains("vbUpdatePlay('Y')", Act("press Play"))
+            ' at the dead ball: a bench player in for the point guard, then another offence
+            Act("press UpdateCoaching") : Act("set pos 1") : Act("set iPlayer " & TeamList.Item(iTeam).GetDepthChart(6))
+            Assert.Contains("""makesub"":true", Act("press MakeSub").Replace(" ", ""))
+            For Each k As String In {"OffStrat", "Pace", "Crash", "3s", "2for1", "LastShot"}
+                Act("set " & sSide & k & " 2")
+            Next
+            Act("press UpdateFromStrategyOffPage")
+            Assert.Contains(If(iSide = 0, "vbUpdateOffStrat('2', '2', '2', '2', '2', '2',", "'2', '2', '2', '2', '2', '2')"), Act("press UpdateToStrategyOffPage"))
+            ' a time-out once his side has the ball, and a play called in it
+            Dim bBall As Boolean = False
+            For i As Integer = 1 To 60
+                Dim m = Regex.Matches(Act("press Play"), "vbUpdateTimeout\('(.)', '(.)'\)")
+                bBall = m.Count > 0 AndAlso m(m.Count - 1).Groups(iSide + 1).Value = "Y"
+                If bBall Then Exit For
+            Next
+            Assert.True(bBall)
+            Dim TimeOuts = Function() CInt(Regex.Match(Act("show #" & If(iSide = 0, "home", "away") & "timeouts"), "TO : (\d+)").Groups(1).Value)
+            Dim iTimeOuts As Integer = TimeOuts()
+            Act("call loadCallTimeOut {""iTeam"":" & iSide & "}")
+            Act("press Play")
+            Assert.Equal(iTimeOuts - 1, TimeOuts())
+            Assert.Contains("""timeout"":true", Act("press UpdateTimeout").Replace(" ", ""))
+            Act("set playcall 1") : Act("set p1 0") : Act("set p2 0") : Act("press CallPlay")
+            ' play on, pause while it runs, then fast forward to the final horn and leave
+            Act("call loadUpdateOptions {""b1"":true,""b2"":false,""b3"":false,""b4"":false}")
+            Dim tPlay = Task.Run(Function() Act("press Play"))
+            Thread.Sleep(1000)
+            Act("call pauseGame")
+            Assert.True(tPlay.Wait(60000))
+            Assert.DoesNotContain("vbShowHalfPost('P')", tPlay.Result)
+            Dim bOver As Boolean = False
+            For i As Integer = 1 To 50
+                bOver = Act("call loadPlay {""bFF"":true}").Contains("vbShowHalfPost('P')")
+                If bOver Then Exit For
+            Next
+            Assert.True(bOver)
+            Assert.Contains(CStr(oGame.HomeScore), Act("show #homescore"))
+            Assert.Contains(CStr(oGame.VisitorScore), Act("show #awayscore"))
+            Assert.Contains("=== page dayschedule.html", Act("press KillGame"))
+
+            Assert.True(oGame.HomeScore > 0 And oGame.VisitorScore > 0 And oGame.HomeScore <> oGame.VisitorScore)
+            Dim bWon As Boolean = If(iSide = 0, oGame.HomeScore > oGame.VisitorScore, oGame.VisitorScore > oGame.HomeScore)
+            Assert.Equal(If(bWon, 1, 0), TeamList.Item(iTeam).Wins)
+            Assert.Equal(If(bWon, 0, 1), TeamList.Item(iTeam).Losses)
+            g_SelectedBox = CStr(oGame.GameNo)
+            Act("go boxscore.html")
+            For Each t As Integer In {oGame.Visitor, oGame.Home}
+                Dim iScore As Integer = If(t = oGame.Home, oGame.HomeScore, oGame.VisitorScore)
+                Dim lStats = Enumerable.Range(1, PlayerList.Count).Select(Function(i) PlayerList.Item(i)).Where(Function(p) p.TeamID = t) _
+                    .Select(Function(p) p.clsGameStatsList.Item(CStr(oGame.GameNo))).Where(Function(s) s IsNot Nothing).ToList()
+                Assert.Equal(iScore, lStats.Sum(Function(s) s.Points))
+                Assert.Equal(iScore, TeamStatsList.Item(t).TeamPoints)
+                Assert.All(lStats.Where(Function(s) s.Minutes > 0), Sub(s) Assert.Equal(1, CurrentStatsList.Item(s.PlayerID).G))
+                ' the box score page: the players' points, starters and bench, add up to the score
+                Dim sGrid As String = Act("show #" & If(t = oGame.Home, "home", "away") & "sboxgrid") & Act("show #" & If(t = oGame.Home, "home", "away") & "bboxgrid")
+                Assert.Equal(iScore, Regex.Matches(sGrid, "^\| \d+ \|.*\| (\d+) \| [+-]?\d+$", RegexOptions.Multiline).Cast(Of Match)().Sum(Function(m) CInt(m.Groups(1).Value)))
+            Next
+            League.TeamLoaded = iTeam
+            Dim iOwn As Integer = If(iSide = 0, oGame.HomeScore, oGame.VisitorScore), iOpp As Integer = If(iSide = 0, oGame.VisitorScore, oGame.HomeScore)
+            Assert.Contains("<a boxscoreID = " & oGame.GameNo & " class='boxscore-link'>" & If(bWon, "W ", "L ") & iOwn & "-" & iOpp, CStr(New teamschedule().loadShowSchedule(webui, Nothing)))
+        Finally
+            RemoveSave(sName)
+        End Try
     End Sub
 
 End Class

@@ -174,6 +174,12 @@ Public Class ExhibitionTests
             ' back on the tournament page (as when loaded again later): the bracket shows the result, next is 2 v 15
             g_webUI.Execute("call loadNextGame {}")
             Assert.Equal(2, iTMGameNumber)
+            ' The page the game left for may still be loading (the game page navigates from its own thread).
+            Dim sw = Diagnostics.Stopwatch.StartNew()
+            Do Until g_webUI.Execute("show #WestR1_1").Contains(CStr(iHome)) OrElse sw.ElapsedMilliseconds > 10000
+                Threading.Thread.Sleep(200)
+                g_webUI.Execute("call loadNextGame {}")
+            Loop
             Assert.Contains(CStr(iHome), g_webUI.Execute("show #WestR1_1"))
         Finally
             ExhibGame = False
