@@ -116,7 +116,8 @@ Partial Public Class CEndSeason
     ''' The contracts move on a season: every running contract loses a year and its later years
     ''' (and options) move up; the team payroll follows the new first year. A contract that ends now
     ''' keeps its last salary until ContractDecisions frees the player. Players who stay with a team
-    ''' of the league earn a Bird year.
+    ''' of the league earn a Bird year. The development league's players, whose rosters the season's
+    ''' end empties (RetirePlayers), are free again for its draft (CDlgDraft).
     ''' </summary>
     Public Sub UpdateContracts()
         Dim i As Integer, y As Integer
@@ -124,7 +125,11 @@ Partial Public Class CEndSeason
 
         For i = 1 To PlayerList.Count
             With PlayerList.Item(i)
-                If .TeamID > 0 And .TeamID <= 136 And .ContractYearsLeft > 0 Then
+                If .TeamID > 32 And .TeamID <= 64 Then
+                    .LastTeamID = .TeamID
+                    .TeamID = 0
+                    .ContractYearsLeft = 0
+                ElseIf .TeamID > 0 And .TeamID <= 136 And .ContractYearsLeft > 0 Then
                     .ContractYearsLeft = .ContractYearsLeft - 1
                     If .ContractYearsLeft > 0 Then
                         iOld = .GetContractYear(1)
@@ -142,6 +147,7 @@ Partial Public Class CEndSeason
         Next i
 
         For i = 1 To Math.Min(TeamList.Count, 64)
+            If i > 32 Then TeamList.Item(i).TeamSalary = 0
             If i <= 32 Then
                 TeamList.Item(i).CapStatus = League.SalaryCap - TeamList.Item(i).TeamSalary
             Else

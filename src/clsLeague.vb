@@ -237,7 +237,7 @@ Public Class clsLeague
     End Sub
 
     Public Function GetLeagueMax(ByVal iIndex As Integer) As Integer
-        GetLeagueMax = LeagueMax(iIndex)
+        GetLeagueMax = LeagueMax(Math.Min(iIndex, 10))
     End Function
 
     Public Sub SetLeagueMax(ByVal iLeagueMax As Integer, ByVal iIndex As Integer)

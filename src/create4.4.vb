@@ -98,6 +98,10 @@ Partial Public Class create4
         For i = 1 To TeamList.Count
             If i <= League.NumTeams Or i > 32 Then oRoster.Initialize(i, False)
         Next i
+        ' SummerTeamList's slots 33 to 36 are the All-Star weekend's squads that CAllStarSetup fills.
+        For i = SummerTeamList.Count + 1 To 36
+            SummerTeamList.Add(New clsTeam With {.TeamID = i})
+        Next i
 
         sFile = My.Application.Info.DirectoryPath & "/app/disk/saves/" & League.GetSaveName(0) & ".pbb"
         modBinary.StoreBinary(sFile)

@@ -348,6 +348,10 @@ Module modBinary
         FileGet(n, iBooks)
         For i As Integer = 1 To iBooks
             oBook = New clsTeamRecord
+            ' CascadeRecords works on the slots themselves, so all 31 must exist.
+            For k As Integer = 0 To 30
+                oBook(k) = New clsTeamRecordInd
+            Next
             FileGet(n, oBook.TeamID)
             FileGet(n, iNames)
             For j As Integer = 1 To iNames

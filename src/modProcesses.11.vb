@@ -107,11 +107,11 @@ Partial Module modProcesses
 
                 End If
 
-                ' Two-way players go to the affiliate for every team, human-run ones included, and
-                ' the 15-player limit above is not checked here.
+                ' Two-way players not already sent down go to the affiliate for every team,
+                ' human-run ones included, while it holds fewer than 15 players.
                 For n = 1 To 2
 
-                    If .GetTwoWayPlayers(n) > 0 Then
+                    If .GetTwoWayPlayers(n) > 0 AndAlso Not PlayerList.Item(.GetTwoWayPlayers(n)).Inactive AndAlso TeamList.Item(.AffilID).NumPlayers < 15 Then
 
                         TeamList.Item(.AffilID).NumPlayers = TeamList.Item(.AffilID).NumPlayers + 1
                         TeamList.Item(.AffilID).SetCurrentPlayers(.GetTwoWayPlayers(n), TeamList.Item(.AffilID).NumPlayers)

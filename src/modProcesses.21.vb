@@ -30,16 +30,27 @@ Partial Module modProcesses
     Public sDraftOrder_Sim(32) As String
 
     ''' <summary>
-    ''' Moves the date on by iDays, one day at a time. Day 1 opens the year's draft pool (its Rookies
-    ''' rows), reaching day 7 holds the rookie combine, day
+    ''' Moves the date on by iDays, one day at a time. Each day an injured player is a day nearer
+    ''' his return (healed when his days run out) and a player worn down by games (EnduranceMax,
+    ''' which each game lowers) gets 2 points back, up to 100. Day 1 opens the year's draft pool (its
+    ''' Rookies rows), reaching day 7 holds the rookie combine, day
     ''' 27 recaps the summer league and day 120 opens the season (stats cleared, preview). Days
     ''' without a stage are passed over: 47 to 102 and 109 to 118. After day 365 the year starts
     ''' again at day 1.
     ''' </summary>
     Public Sub AdvanceDate(ByVal iDays As Integer)
-        Dim i As Integer
+        Dim i As Integer, p As Integer
 
         For i = 1 To iDays
+            For p = 1 To PlayerList.Count
+                With PlayerList.Item(p)
+                    If .TimeInjured > 0 Then
+                        .TimeInjured = .TimeInjured - 1
+                        If .TimeInjured = 0 Then .InjuryID = 0
+                    End If
+                    If .EnduranceMax < 100 Then .EnduranceMax = Math.Min(100, .EnduranceMax + 2)
+                End With
+            Next p
             League.GameDate = League.GameDate + 1
             If League.GameDate > 365 Then League.GameDate = 1
             If League.GameDate = 47 Then League.GameDate = 103
