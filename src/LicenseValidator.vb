@@ -1,5 +1,3 @@
-Imports QlmLicenseLib
-
 Namespace QLM
     ''' <summary>
     ''' Validates the game's licence at start-up through the licence library, with the licence wizard's
@@ -7,7 +5,7 @@ Namespace QLM
     ''' </summary>
     Public Class LicenseValidator
         Private ReadOnly m_settingsFile As String
-        Private ReadOnly m_license As New QlmLicense
+        Private ReadOnly m_license As New QlmLicenseLib.QlmLicense
         Public CustomData1 As String
         Public CustomData2 As String
         Public CustomData3 As String
@@ -16,7 +14,7 @@ Namespace QLM
             m_settingsFile = settingsFile
         End Sub
 
-        Public ReadOnly Property QlmLicenseObject As QlmLicense
+        Public ReadOnly Property QlmLicenseObject As QlmLicenseLib.QlmLicense
             Get
                 Return m_license
             End Get
@@ -25,7 +23,7 @@ Namespace QLM
         ''' <summary>
         ''' True only when the settings file is valid and the library validates the licence; err says why not.
         ''' </summary>
-        Public Function ValidateLicenseAtStartup(binding As ELicenseBinding, ByRef licenseChanged As Boolean, ByRef err As String) As Boolean
+        Public Function ValidateLicenseAtStartup(binding As QlmLicenseLib.ELicenseBinding, ByRef licenseChanged As Boolean, ByRef err As String) As Boolean
             licenseChanged = False
             Return m_license.ValidateSettingsFile(m_settingsFile, err)
         End Function

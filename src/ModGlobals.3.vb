@@ -16,7 +16,7 @@ Partial Module ModGlobals
     ''' with fixed odds from adjusted credits. Other human owners get rows with zeros. Workouts and
     ''' the mock draft run only after every owner's table is rebuilt.
     ''' </summary>
-    Private Sub GenerateRookieReports()
+    Public Sub GenerateRookieReports()
 
         Dim x As Integer
         Dim y As Integer

@@ -1,5 +1,3 @@
-Imports ElectricUI
-
 Partial Public Class collegedraft
     Inherits BasePageHandler
     Implements ICustomPageBackground

@@ -1,5 +1,3 @@
-Imports ElectricUI
-
 Partial Public Class dayschedule
     Inherits BasePageHandler
     Implements ICustomPageBackground

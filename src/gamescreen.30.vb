@@ -1,5 +1,3 @@
-Imports ElectricUI
-
 Partial Public Class gamescreen
 
 #Region "Possession loop"

@@ -1,5 +1,3 @@
-Imports ElectricUI.Au.DataAccess
-
 Partial Public Class gamescreen
 
 #Region "From the simulation engine"
@@ -130,7 +128,7 @@ Partial Public Class gamescreen
     ''' </summary>
     Private Sub UpdatePlayerIntangibles()
         Dim DBCommand As String
-        Dim Parameters As New List(Of insertParameterSQLite)
+        Dim Parameters As New List(Of ElectricUI.Au.DataAccess.insertParameterSQLite)
 
         Dim i As Integer
         Dim j As Integer
@@ -214,18 +212,18 @@ Partial Public Class gamescreen
                                         g_webUI.executeJavaScript("_e.include.incidentnotifyToast('" & strMsg2 & "')")
                                     End If
 
-                                    Parameters = New List(Of insertParameterSQLite)
-                                    Parameters.Add(New insertParameterSQLite() With {.name = "@From", .value = "Coach " & NonPlayerList.Item(TeamList.Item(mTeam(i).TeamID).GetCoachID(2)).GetLastName})
-                                    Parameters.Add(New insertParameterSQLite() With {.name = "@Subject", .value = "Post Game Incident Report"})
-                                    Parameters.Add(New insertParameterSQLite() With {.name = "@Message", .value = "I think you need to know about something that happened after you left the locker room. Apparently " & PlayerList.Item(mPlayers(i, j).PlayerID).GetFirstName & " " & PlayerList.Item(mPlayers(i, j).PlayerID).GetLastName & " started yelling at " & PlayerList.Item(TeamList.Item(mTeam(i).TeamID).GetSubMatrix(mPlayers(i, j).Position, 1)).GetFirstName & " " & PlayerList.Item(TeamList.Item(mTeam(i).TeamID).GetSubMatrix(mPlayers(i, j).Position, 1)).GetLastName & ". He accused him of costing us this game and claimed he could do a far better job if given the chance. I'll leave it up to you to handle this one but be careful, this probably won't be the only instance like this." & vbNewLine & vbNewLine & PlayerList.Item(mPlayers(i, j).PlayerID).GetFirstName & " " & PlayerList.Item(mPlayers(i, j).PlayerID).GetLastName & "'s attitude towards his teammates has dropped because of this incident."})
-                                    Parameters.Add(New insertParameterSQLite() With {.name = "@Day", .value = League.GameDate})
-                                    Parameters.Add(New insertParameterSQLite() With {.name = "@UserID", .value = TeamList.Item(mTeam(i).TeamID).GMID})
-                                    Parameters.Add(New insertParameterSQLite() With {.name = "@ActionNeeded", .value = 1})
-                                    Parameters.Add(New insertParameterSQLite() With {.name = "@ActionTaken", .value = 0})
-                                    Parameters.Add(New insertParameterSQLite() With {.name = "@Read", .value = 0})
-                                    Parameters.Add(New insertParameterSQLite() With {.name = "@Player", .value = 0})
-                                    Parameters.Add(New insertParameterSQLite() With {.name = "@TeamID", .value = NonPlayerList.Item(TeamList.Item(mTeam(i).TeamID).GMID).TeamID})
-                                    Parameters.Add(New insertParameterSQLite() With {.name = "@Type", .value = "incident3"})
+                                    Parameters = New List(Of ElectricUI.Au.DataAccess.insertParameterSQLite)
+                                    Parameters.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite() With {.name = "@From", .value = "Coach " & NonPlayerList.Item(TeamList.Item(mTeam(i).TeamID).GetCoachID(2)).GetLastName})
+                                    Parameters.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite() With {.name = "@Subject", .value = "Post Game Incident Report"})
+                                    Parameters.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite() With {.name = "@Message", .value = "I think you need to know about something that happened after you left the locker room. Apparently " & PlayerList.Item(mPlayers(i, j).PlayerID).GetFirstName & " " & PlayerList.Item(mPlayers(i, j).PlayerID).GetLastName & " started yelling at " & PlayerList.Item(TeamList.Item(mTeam(i).TeamID).GetSubMatrix(mPlayers(i, j).Position, 1)).GetFirstName & " " & PlayerList.Item(TeamList.Item(mTeam(i).TeamID).GetSubMatrix(mPlayers(i, j).Position, 1)).GetLastName & ". He accused him of costing us this game and claimed he could do a far better job if given the chance. I'll leave it up to you to handle this one but be careful, this probably won't be the only instance like this." & vbNewLine & vbNewLine & PlayerList.Item(mPlayers(i, j).PlayerID).GetFirstName & " " & PlayerList.Item(mPlayers(i, j).PlayerID).GetLastName & "'s attitude towards his teammates has dropped because of this incident."})
+                                    Parameters.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite() With {.name = "@Day", .value = League.GameDate})
+                                    Parameters.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite() With {.name = "@UserID", .value = TeamList.Item(mTeam(i).TeamID).GMID})
+                                    Parameters.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite() With {.name = "@ActionNeeded", .value = 1})
+                                    Parameters.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite() With {.name = "@ActionTaken", .value = 0})
+                                    Parameters.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite() With {.name = "@Read", .value = 0})
+                                    Parameters.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite() With {.name = "@Player", .value = 0})
+                                    Parameters.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite() With {.name = "@TeamID", .value = NonPlayerList.Item(TeamList.Item(mTeam(i).TeamID).GMID).TeamID})
+                                    Parameters.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite() With {.name = "@Type", .value = "incident3"})
                                     DBCommand = "INSERT INTO Emails ([From], Subject, Message, Day, UserID, ActionNeeded, ActionTaken, Read, Player, TeamID, Type) VALUES (@From, @Subject, @Message, @Day, @UserID, @ActionNeeded, @ActionTaken, @Read, @Player, @TeamID, @Type)"
                                     If NonPlayerList.Item(TeamList.Item(mTeam(i).TeamID).GMID).IsHuman Then
                                         g_ownerDB(NonPlayerList.Item(TeamList.Item(mTeam(i).TeamID).GMID).NonPlayerID).preparedInsert(DBCommand, Parameters, Nothing)
@@ -249,18 +247,18 @@ Partial Public Class gamescreen
                                             g_webUI.executeJavaScript("_e.include.incidentnotifyToast('" & strMsg2 & "')")
                                         End If
 
-                                        Parameters = New List(Of insertParameterSQLite)
-                                        Parameters.Add(New insertParameterSQLite() With {.name = "@From", .value = "Coach " & NonPlayerList.Item(TeamList.Item(mTeam(i).TeamID).GetCoachID(2)).GetLastName})
-                                        Parameters.Add(New insertParameterSQLite() With {.name = "@Subject", .value = "Post Game Incident Report"})
-                                        Parameters.Add(New insertParameterSQLite() With {.name = "@Message", .value = "I think you need to know about something that happened after you left the locker room. A couple of the guys came to me and said that " & PlayerList.Item(mPlayers(i, j).PlayerID).GetFirstName & " " & PlayerList.Item(mPlayers(i, j).PlayerID).GetLastName & " was mouthing off about " & PlayerList.Item(TeamList.Item(mTeam(i).TeamID).GetSubMatrix(mPlayers(i, j).Position, 1)).GetFirstName & " " & PlayerList.Item(TeamList.Item(mTeam(i).TeamID).GetSubMatrix(mPlayers(i, j).Position, 1)).GetLastName & ". He was saying the usual stuff about how you don't like him and we would be so much better if you played him instead. I'll leave it up to you to handle this one but be careful, this probably won't be the only instance like this." & vbNewLine & vbNewLine & PlayerList.Item(mPlayers(i, j).PlayerID).GetFirstName & " " & PlayerList.Item(mPlayers(i, j).PlayerID).GetLastName & "'s attitude towards his teammates has dropped because of this incident."})
-                                        Parameters.Add(New insertParameterSQLite() With {.name = "@Day", .value = League.GameDate})
-                                        Parameters.Add(New insertParameterSQLite() With {.name = "@UserID", .value = TeamList.Item(mTeam(i).TeamID).GMID})
-                                        Parameters.Add(New insertParameterSQLite() With {.name = "@ActionNeeded", .value = 1})
-                                        Parameters.Add(New insertParameterSQLite() With {.name = "@ActionTaken", .value = 0})
-                                        Parameters.Add(New insertParameterSQLite() With {.name = "@Read", .value = 0})
-                                        Parameters.Add(New insertParameterSQLite() With {.name = "@Player", .value = 0})
-                                        Parameters.Add(New insertParameterSQLite() With {.name = "@TeamID", .value = NonPlayerList.Item(TeamList.Item(mTeam(i).TeamID).GMID).TeamID})
-                                        Parameters.Add(New insertParameterSQLite() With {.name = "@Type", .value = "incident3"})
+                                        Parameters = New List(Of ElectricUI.Au.DataAccess.insertParameterSQLite)
+                                        Parameters.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite() With {.name = "@From", .value = "Coach " & NonPlayerList.Item(TeamList.Item(mTeam(i).TeamID).GetCoachID(2)).GetLastName})
+                                        Parameters.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite() With {.name = "@Subject", .value = "Post Game Incident Report"})
+                                        Parameters.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite() With {.name = "@Message", .value = "I think you need to know about something that happened after you left the locker room. A couple of the guys came to me and said that " & PlayerList.Item(mPlayers(i, j).PlayerID).GetFirstName & " " & PlayerList.Item(mPlayers(i, j).PlayerID).GetLastName & " was mouthing off about " & PlayerList.Item(TeamList.Item(mTeam(i).TeamID).GetSubMatrix(mPlayers(i, j).Position, 1)).GetFirstName & " " & PlayerList.Item(TeamList.Item(mTeam(i).TeamID).GetSubMatrix(mPlayers(i, j).Position, 1)).GetLastName & ". He was saying the usual stuff about how you don't like him and we would be so much better if you played him instead. I'll leave it up to you to handle this one but be careful, this probably won't be the only instance like this." & vbNewLine & vbNewLine & PlayerList.Item(mPlayers(i, j).PlayerID).GetFirstName & " " & PlayerList.Item(mPlayers(i, j).PlayerID).GetLastName & "'s attitude towards his teammates has dropped because of this incident."})
+                                        Parameters.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite() With {.name = "@Day", .value = League.GameDate})
+                                        Parameters.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite() With {.name = "@UserID", .value = TeamList.Item(mTeam(i).TeamID).GMID})
+                                        Parameters.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite() With {.name = "@ActionNeeded", .value = 1})
+                                        Parameters.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite() With {.name = "@ActionTaken", .value = 0})
+                                        Parameters.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite() With {.name = "@Read", .value = 0})
+                                        Parameters.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite() With {.name = "@Player", .value = 0})
+                                        Parameters.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite() With {.name = "@TeamID", .value = NonPlayerList.Item(TeamList.Item(mTeam(i).TeamID).GMID).TeamID})
+                                        Parameters.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite() With {.name = "@Type", .value = "incident3"})
                                         DBCommand = "INSERT INTO Emails ([From], Subject, Message, Day, UserID, ActionNeeded, ActionTaken, Read, Player, TeamID, Type) VALUES (@From, @Subject, @Message, @Day, @UserID, @ActionNeeded, @ActionTaken, @Read, @Player, @TeamID, @Type)"
                                         If NonPlayerList.Item(TeamList.Item(mTeam(i).TeamID).GMID).IsHuman Then
                                             g_ownerDB(NonPlayerList.Item(TeamList.Item(mTeam(i).TeamID).GMID).NonPlayerID).preparedInsert(DBCommand, Parameters, Nothing)
@@ -372,27 +370,27 @@ Partial Public Class gamescreen
     ''' </summary>
     Private Sub UpdateDB(ByRef intWinner As Integer, ByRef intLoser As Integer)
         Dim DBCommand As String
-        Dim Parameters As New List(Of insertParameterSQLite)
-        Parameters = New List(Of insertParameterSQLite)
+        Dim Parameters As New List(Of ElectricUI.Au.DataAccess.insertParameterSQLite)
+        Parameters = New List(Of ElectricUI.Au.DataAccess.insertParameterSQLite)
 
-        Parameters.Add(New insertParameterSQLite() With {.name = "@SeasonID", .value = League.SeasonID})
+        Parameters.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite() With {.name = "@SeasonID", .value = League.SeasonID})
         If HomeID <= 32 Then
-            Parameters.Add(New insertParameterSQLite() With {.name = "@LeagueID", .value = 1})
+            Parameters.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite() With {.name = "@LeagueID", .value = 1})
         ElseIf HomeID <= 64 Then
-            Parameters.Add(New insertParameterSQLite() With {.name = "@LeagueID", .value = 2})
+            Parameters.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite() With {.name = "@LeagueID", .value = 2})
         Else
-            Parameters.Add(New insertParameterSQLite() With {.name = "@LeagueID", .value = 3})
+            Parameters.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite() With {.name = "@LeagueID", .value = 3})
         End If
-        Parameters.Add(New insertParameterSQLite() With {.name = "@ChampID", .value = TeamList.Item(intWinner).TeamID})
+        Parameters.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite() With {.name = "@ChampID", .value = TeamList.Item(intWinner).TeamID})
         If HomeID <= 64 Then
-            Parameters.Add(New insertParameterSQLite() With {.name = "@Champs", .value = TeamList.Item(intWinner).GetCityName()})
+            Parameters.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite() With {.name = "@Champs", .value = TeamList.Item(intWinner).GetCityName()})
         Else
-            Parameters.Add(New insertParameterSQLite() With {.name = "@Champs", .value = TeamList.Item(intWinner).GetCityName & " (" & League.GetConfName(GetEuroDivision(HomeID) - 10) & ")"})
+            Parameters.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite() With {.name = "@Champs", .value = TeamList.Item(intWinner).GetCityName & " (" & League.GetConfName(GetEuroDivision(HomeID) - 10) & ")"})
         End If
 
-        Parameters.Add(New insertParameterSQLite() With {.name = "@Loser", .value = TeamList.Item(intLoser).GetCityName()})
-        Parameters.Add(New insertParameterSQLite() With {.name = "@ChampWins", .value = TeamList.Item(intWinner).PlayoffWins})
-        Parameters.Add(New insertParameterSQLite() With {.name = "@LoserWins", .value = TeamList.Item(intLoser).PlayoffWins})
+        Parameters.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite() With {.name = "@Loser", .value = TeamList.Item(intLoser).GetCityName()})
+        Parameters.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite() With {.name = "@ChampWins", .value = TeamList.Item(intWinner).PlayoffWins})
+        Parameters.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite() With {.name = "@LoserWins", .value = TeamList.Item(intLoser).PlayoffWins})
         DBCommand = "INSERT INTO Champions (SeasonID, LeagueID, ChampID, Champs, Loser, ChampWins, LoserWins) VALUES (@SeasonID, @LeagueID, @ChampID, @Champs, @Loser, @ChampWins, @LoserWins)"
         g_gameDB.preparedInsert(DBCommand, Parameters, Nothing)
         NonPlayerList.Item(TeamList.Item(intWinner).GMID).FireRating = -10

@@ -1,4 +1,3 @@
-Imports ElectricUI.Au.DataAccess
 Partial Public Class gamescreen
     Inherits ElectricUI.BasePageHandler
     Implements ElectricUI.ICustomPageBackground
@@ -14,16 +13,16 @@ Partial Public Class gamescreen
         Dim iWinner As Integer
         Dim iNextGame As Integer
         Dim bHome As Boolean
-        Dim prms As New List(Of insertParameterSQLite)
+        Dim prms As New List(Of ElectricUI.Au.DataAccess.insertParameterSQLite)
 
         sFile = My.Application.Info.DirectoryPath & "\app\disk\tournaments\" & TMFile
         g_miscDB = Nothing
-        g_miscDB = New SQLite(sFile, True, False)
+        g_miscDB = New ElectricUI.Au.DataAccess.SQLite(sFile, True, False)
 
-        prms.Add(New insertParameterSQLite With {.name = "@HomeScore", .value = mWorking.ScoreHome})
-        prms.Add(New insertParameterSQLite With {.name = "@AwayScore", .value = mWorking.ScoreAway})
-        prms.Add(New insertParameterSQLite With {.name = "@Region", .value = iTMRegion})
-        prms.Add(New insertParameterSQLite With {.name = "@GameNumber", .value = iTMGameNumber})
+        prms.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite With {.name = "@HomeScore", .value = mWorking.ScoreHome})
+        prms.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite With {.name = "@AwayScore", .value = mWorking.ScoreAway})
+        prms.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite With {.name = "@Region", .value = iTMRegion})
+        prms.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite With {.name = "@GameNumber", .value = iTMGameNumber})
         g_miscDB.preparedInsert("UPDATE Scores SET HomeScore = @HomeScore, AwayScore = @AwayScore WHERE Region = @Region AND GameNumber = @GameNumber", prms, Nothing)
 
         ' As in the summer-league tournament, the home side goes through only with the higher score.
@@ -55,10 +54,10 @@ Partial Public Class gamescreen
         End Select
 
         If iNextGame > 0 Then
-            prms = New List(Of insertParameterSQLite)
-            prms.Add(New insertParameterSQLite With {.name = "@Seed", .value = iWinner})
-            prms.Add(New insertParameterSQLite With {.name = "@Region", .value = iTMRegion})
-            prms.Add(New insertParameterSQLite With {.name = "@GameNumber", .value = iNextGame})
+            prms = New List(Of ElectricUI.Au.DataAccess.insertParameterSQLite)
+            prms.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite With {.name = "@Seed", .value = iWinner})
+            prms.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite With {.name = "@Region", .value = iTMRegion})
+            prms.Add(New ElectricUI.Au.DataAccess.insertParameterSQLite With {.name = "@GameNumber", .value = iNextGame})
             If bHome Then
                 g_miscDB.preparedInsert("UPDATE Scores SET Home = @Seed WHERE Region = @Region AND GameNumber = @GameNumber", prms, Nothing)
             Else

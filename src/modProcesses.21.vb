@@ -33,7 +33,7 @@ Partial Module modProcesses
     ''' Moves the date on by iDays, one day at a time. Each day an injured player is a day nearer
     ''' his return (healed when his days run out) and a player worn down by games (EnduranceMax,
     ''' which each game lowers) gets 2 points back, up to 100. Day 1 opens the year's draft pool (its
-    ''' Rookies rows), reaching day 7 holds the rookie combine, day
+    ''' Rookies rows and the human owners' scouting reports), reaching day 7 holds the rookie combine, day
     ''' 27 recaps the summer league and day 120 opens the season (stats cleared, preview). Days
     ''' without a stage are passed over: 47 to 102 and 109 to 118. After day 365 the year starts
     ''' again at day 1.
@@ -58,6 +58,7 @@ Partial Module modProcesses
             Select Case League.GameDate
                 Case 1
                     SetupRookieRows()
+                    GenerateRookieReports()
                 Case 7
                     GenerateRookieCombine()
                 Case 27

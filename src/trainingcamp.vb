@@ -1,5 +1,3 @@
-Imports ElectricUI
-
 ''' <summary>
 ''' Training camp page (day 106). Run Camp holds the camp of every team (RunTC from the page), which
 ''' writes the user's players' results into #tcresultstext and moves the date on.

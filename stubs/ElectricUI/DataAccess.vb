@@ -1,8 +1,6 @@
 ' Stand-in for the ElectricUI framework's SQLite data access, over System.Data.SQLite.
 ' Every statement commits at once (no open transaction) and no lock is held between calls, so
 ' several instances can stay open on one file and other code reads the writes right away.
-Imports System.Data.SQLite
-
 Namespace ElectricUI.Au.DataAccess
 
     ''' <summary>One named parameter ("@Name") of a prepared statement.</summary>

@@ -1,7 +1,5 @@
 ' Stand-in for the ElectricUI framework: HelperLib reads a value of the JSON object that a page's
 ' script sends to a handler function (a Dictionary(Of String, Object) or a Newtonsoft JObject).
-Imports Newtonsoft.Json.Linq
-
 Namespace ElectricUI
 
     Public Module HelperLib

@@ -1,8 +1,5 @@
 ' Stand-in for the ElectricUI framework (HTML page UI): the page handler base class, the page
 ' interfaces and the application class, as the program uses them (see the host in WebUI.vb).
-Imports System.Collections.Specialized
-Imports System.Windows.Forms
-
 Namespace ElectricUI
 
     ''' <summary>Marker for a page handler; passed to modals as the active page.</summary>

@@ -31,13 +31,6 @@
 '   help                      this text          quit        exit (also at the end of input)
 '   dialog                    print the open WinForms dialog (MessageBox, MsgBox, file dialog); one is printed when it opens
 '   click <button text>       press that dialog's button   type <text>  fill its first text box (a file dialog's file name)
-Imports System.Collections.Specialized
-Imports System.Reflection
-Imports System.Text
-Imports System.Text.RegularExpressions
-Imports System.Threading
-Imports System.Windows.Forms
-
 Namespace ElectricUI
 
     Public Class WebUI

@@ -1,5 +1,3 @@
-Imports ElectricUI.Au.DataAccess
-
 ''' <summary>Creating a league behind the licence check: the quick start through create and create4, the custom path through create2, create3 and create4.</summary>
 <Collection("League")>
 Public Class CreateLeagueTests

@@ -1,7 +1,3 @@
-Imports System.Text.RegularExpressions
-Imports System.Threading
-Imports System.Threading.Tasks
-
 ''' <summary>
 ''' A game simulated through CSimEngine as dayschedule's RunSim drives it, on TestLeague's league
 ''' (the quick start cannot build one yet): team 2 at team 1 on day 150.

@@ -1,5 +1,3 @@
-Imports System.Data.SQLite
-
 ''' <summary>
 ''' The matchup maker and the tournament maker through their pages' own functions, on a small
 ''' historical.db made here (the project ships none): two clubs of 12 players in 1990.

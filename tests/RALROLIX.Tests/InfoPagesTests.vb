@@ -1,5 +1,3 @@
-Imports System.Text.RegularExpressions
-
 ''' <summary>
 ''' A quick-start league (Pat Doe, head coach of team 5) taken through the calendar's steps to the
 ''' season (training staff levels of the workouts, the default schedule, training camp and the

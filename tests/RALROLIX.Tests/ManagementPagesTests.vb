@@ -1,6 +1,3 @@
-Imports System.Text.RegularExpressions
-Imports System.Windows.Forms
-
 ''' <summary>One quick-start league (Pat Doe, head coach of team 5) that a test class shares.</summary>
 Public Class ManagementLeague
     Implements IDisposable
@@ -268,7 +265,7 @@ Public Class ManagementPagesTests
         Dim sAsked As String = ""
         File.WriteAllText(Path.Combine(Saves, sName & ".pbb"), "")
         ' The program's Yes/No box is answered No from a timer, which ticks inside the box's loop.
-        Dim oTimer As New Timer With {.Interval = 100}
+        Dim oTimer As New System.Windows.Forms.Timer With {.Interval = 100}
         AddHandler oTimer.Tick, Sub()
                                     Dim f As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(x) x.Visible AndAlso x.Modal)
                                     If f Is Nothing Then Return

@@ -1,5 +1,3 @@
-Imports System.Windows.Forms
-
 ''' <summary>
 ''' Saving a league with modBinary's StoreBinary and loading it back with CleanStructure and
 ''' LoadGameBinary, on TestLeague's league (the quick start cannot build one yet); Save As's check
@@ -85,7 +83,7 @@ Public Class SaveLoadTests
         Dim oLast As Object = LastSave()
         Dim webui As WebUI = QuickStartLeague(sName)
         ' The file dialog is answered from a timer, which ticks inside the dialog's loop.
-        Dim oTimer As New Timer With {.Interval = 200}
+        Dim oTimer As New System.Windows.Forms.Timer With {.Interval = 200}
         AddHandler oTimer.Tick, Sub()
                                     Dim f As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(x) x.Visible AndAlso x.Modal)
                                     If f Is Nothing Then Return

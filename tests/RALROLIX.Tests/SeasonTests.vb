@@ -1,0 +1,154 @@
+''' <summary>
+''' A quick-start league (its user the head coach of team 5) taken from its first day through a
+''' whole season into the next season's draft as the user takes it: the side menu's Advance, the page a stage
+''' opens and its button, and the day schedule's Sim on the days that are played. On the way it
+''' keeps what the tests check: the draft, the standings when the regular season ends, the
+''' playoffs' end, and the players before and after the season's end.
+''' </summary>
+Public Class SeasonRun
+
+    ''' <summary>The buttons a user presses on a stage's page, in turn.</summary>
+    Private Shared ReadOnly StagePages As New Dictionary(Of String, String()) From {
+        {"html/collegedraft.html", {"StartDraft", "CPUFinish", "EndDraft"}}, {"html/setupschedule.html", {"Default"}},
+        {"html/summerinvites.html", {"Advance"}}, {"html/trainingcamp.html", {"RunCamp"}},
+        {"html/setuprookies.html", {"Default"}}, {"html/lottery.html", {"EndLottery"}}}
+
+    Public ReadOnly FirstSeason As Integer, NextSeason As Integer
+    ''' <summary>After the next season's draft, for each Draft row: its team, the player's team, and whether that roster holds him.</summary>
+    Public ReadOnly Drafted As New List(Of Tuple(Of Integer, Integer, Boolean))
+    ''' <summary>Day 297, for each league team: wins, losses, and the games it won and lost in the schedule of days 120 to 296.</summary>
+    Public ReadOnly Standings As New List(Of Integer())
+    ''' <summary>Each league team's titles on day 120 and day 353, and its wins in the games from day 340 on (the final).</summary>
+    Public ReadOnly Titles As New List(Of Integer())
+    ''' <summary>Day 363 and the next season's day 1, by PlayerID: team, age and contract years left.</summary>
+    Public ReadOnly Before As New Dictionary(Of Integer, Integer()), After As New Dictionary(Of Integer, Integer())
+
+    Public Sub New()
+        ' the college draft looks up each pick's jersey numbers in the user's historical.db
+        Dim sHistorical As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "app", "disk", "setup_files", "historical.db")
+        Directory.CreateDirectory(Path.GetDirectoryName(sHistorical))
+        Using cn As New SQLiteConnection("Data Source=" & sHistorical)
+            cn.Open()
+            Using cmd As New SQLiteCommand("CREATE TABLE IF NOT EXISTS UniqueIDs(UniqueID TEXT, Jersey1 INTEGER, Jersey2 INTEGER, Jersey3 INTEGER, Jersey4 INTEGER, Jersey5 INTEGER)", cn)
+                cmd.ExecuteNonQuery()
+            End Using
+        End Using
+        TestLeague.RemoveSave("SEASON")
+        Dim webui As WebUI = TestLeague.QuickStartLeague("SEASON")
+        FirstSeason = League.SeasonID
+        RunTo(webui, 120)
+        Dim iTitles() As Integer = Enumerable.Range(1, League.NumTeams).Select(Function(t) TeamList.Item(t).TeamChampionships).ToArray()
+        RunTo(webui, 297)
+        For t As Integer = 1 To League.NumTeams
+            Dim iWon As Integer = 0, iLost As Integer = 0
+            For d As Integer = 120 To 296
+                For g As Integer = 1 To ScheduleList(d).Count
+                    With ScheduleList(d).Item(g)
+                        If .Home = t Or .Visitor = t Then
+                            If (.Home = t) = (.HomeScore > .VisitorScore) Then iWon += 1 Else iLost += 1
+                        End If
+                    End With
+                Next
+            Next
+            Standings.Add({TeamList.Item(t).Wins, TeamList.Item(t).Losses, iWon, iLost})
+        Next
+        RunTo(webui, 353)
+        For t As Integer = 1 To League.NumTeams
+            Dim iFinal As Integer = 0
+            For d As Integer = 340 To 352
+                For g As Integer = 1 To ScheduleList(d).Count
+                    With ScheduleList(d).Item(g)
+                        If (.Home = t And .HomeScore > .VisitorScore) Or (.Visitor = t And .VisitorScore > .HomeScore) Then iFinal += 1
+                    End With
+                Next
+            Next
+            Titles.Add({iTitles(t - 1), TeamList.Item(t).TeamChampionships, iFinal})
+        Next
+        RunTo(webui, 363)
+        Snapshot(Before)
+        RunTo(webui, 1)
+        Snapshot(After)
+        NextSeason = League.SeasonID
+        ' the rookie class made on day 119 is drafted on the new season's day 9
+        RunTo(webui, 11)
+        For Each row In g_gameDB.loadDataListSQL("SELECT PlayerID, TeamID FROM Draft WHERE SeasonID = " & League.SeasonID)
+            Dim p As clsPlayer = Enumerable.Range(1, PlayerList.Count).Select(Function(i) PlayerList.Item(i)).First(Function(x) x.GetUniqueID = CStr(row("PlayerID")))
+            Drafted.Add(Tuple.Create(CInt(row("TeamID")), p.TeamID, Enumerable.Range(1, 20).Any(Function(k) TeamList.Item(p.TeamID).GetCurrentPlayers(k) = p.PlayerID)))
+        Next
+    End Sub
+
+    Private Shared Sub Snapshot(ByVal d As Dictionary(Of Integer, Integer()))
+        For i As Integer = 1 To PlayerList.Count
+            With PlayerList.Item(i)
+                d(.PlayerID) = { .TeamID, .Age, .ContractYearsLeft}
+            End With
+        Next
+    End Sub
+
+    ''' <summary>Advances or sims until the date is iDay; a day that does not move on three times fails with what the host printed.</summary>
+    Private Shared Sub RunTo(ByVal webui As WebUI, ByVal iDay As Integer)
+        Dim iStuck As Integer, sOut As String = ""
+        Do Until League.GameDate = iDay
+            Dim d As Integer = League.GameDate
+            If GetPlaySim() Then
+                sOut = webui.Execute("go dayschedule.html") & webui.Execute("set iDays " & If(iDay > d, iDay - d, 400)) & webui.Execute("press SimDays")
+            Else
+                Dim oNext As Dictionary(Of String, Object) = New sidemenu().loadAdvance(webui, Nothing)
+                If Not CBool(oNext("action")) Then
+                    sOut = webui.Execute("go " & CStr(oNext("nextpage")))
+                    If StagePages.ContainsKey(CStr(oNext("nextpage"))) Then
+                        For Each sButton As String In StagePages(CStr(oNext("nextpage")))
+                            sOut &= webui.Execute("press " & sButton)
+                        Next
+                    End If
+                End If
+            End If
+            If League.GameDate = d Then iStuck += 1 Else iStuck = 0
+            If iStuck = 3 Then Throw New Exception("day " & d & " does not move on: " & sOut)
+        Loop
+    End Sub
+
+End Class
+
+<Collection("League")>
+Public Class SeasonTests
+    Implements IClassFixture(Of SeasonRun)
+
+    Private ReadOnly Run As SeasonRun
+
+    Public Sub New(ByVal oRun As SeasonRun)
+        Run = oRun
+    End Sub
+
+    <Fact>
+    Public Sub TheDraftPutsEachPickOnTheDraftingTeam()
+        Assert.Equal(2 * League.NumTeams, Run.Drafted.Count)
+        Assert.All(Run.Drafted, Sub(p)
+                                    Assert.Equal(p.Item1, p.Item2)
+                                    Assert.True(p.Item3)
+                                End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub RegularSeasonStandingsAgreeWithTheGamesAndThePlayoffsCrownOneChampion()
+        Assert.All(Run.Standings, Sub(s)
+                                      Assert.Equal(82, s(0) + s(1))
+                                      Assert.Equal({s(2), s(3)}, {s(0), s(1)})
+                                  End Sub)
+        ' the final's winner (four wins from day 340 on) is the one team with a new title
+        Dim oChampions = Run.Titles.Where(Function(t) t(1) = t(0) + 1).ToList()
+        Assert.Single(oChampions)
+        Assert.Equal(4, oChampions(0)(2))
+        Assert.All(Run.Titles.Except(oChampions), Sub(t) Assert.Equal(t(0), t(1)))
+    End Sub
+
+    <Fact>
+    Public Sub TheSeasonsEndStartsTheNextSeason()
+        Assert.Equal(Run.FirstSeason + 1, Run.NextSeason)
+        ' players who stay with their league team are a year older with a contract year less
+        Dim oStayed = Run.Before.Where(Function(b) b.Value(0) >= 1 And b.Value(0) <= League.NumTeams And b.Value(2) >= 2 AndAlso Run.After(b.Key)(0) = b.Value(0)).ToList()
+        Assert.True(oStayed.Count > 200, oStayed.Count.ToString())
+        Assert.All(oStayed, Sub(b) Assert.Equal({b.Value(1) + 1, b.Value(2) - 1}, {Run.After(b.Key)(1), Run.After(b.Key)(2)}))
+    End Sub
+
+End Class
