@@ -2,8 +2,8 @@
 ''' A quick-start league (its user the head coach of team 5) taken from its first day through a
 ''' whole season into the next season's draft as the user takes it: the side menu's Advance, the page a stage
 ''' opens and its button, and the day schedule's Sim on the days that are played. On the way it
-''' keeps what the tests check: the draft, the standings when the regular season ends, the
-''' playoffs' end, and the players before and after the season's end.
+''' keeps what the tests check: the draft, the standings and the web site when the regular season
+''' ends, the playoffs' end, and the players before and after the season's end.
 ''' </summary>
 Public Class SeasonRun
 
@@ -11,13 +11,17 @@ Public Class SeasonRun
     Private Shared ReadOnly StagePages As New Dictionary(Of String, String()) From {
         {"html/collegedraft.html", {"StartDraft", "CPUFinish", "EndDraft"}}, {"html/setupschedule.html", {"Default"}},
         {"html/summerinvites.html", {"Advance"}}, {"html/trainingcamp.html", {"RunCamp"}},
-        {"html/setuprookies.html", {"Default"}}, {"html/lottery.html", {"EndLottery"}}}
+        {"html/setuprookies.html", {"Default"}}, {"html/lottery.html", {"EndLottery"}},
+        {"html/coachhireoffseason.html", {"EndDay"}}, {"html/workouts.html", {"EndWorkouts"}}, {"html/freeagentsoffseason.html", {"EndDay"}},
+        {"html/dlgdraft.html", {"EndDraft"}}}
 
     Public ReadOnly FirstSeason As Integer, NextSeason As Integer
     ''' <summary>After the next season's draft, for each Draft row: its team, the player's team, and whether that roster holds him.</summary>
     Public ReadOnly Drafted As New List(Of Tuple(Of Integer, Integer, Boolean))
     ''' <summary>Day 297, for each league team: wins, losses, and the games it won and lost in the schedule of days 120 to 296.</summary>
     Public ReadOnly Standings As New List(Of Integer())
+    ''' <summary>The web site published on day 297, by file name, and the league's games played by then: box-score page, home and visiting city, home and visiting score.</summary>
+    Public ReadOnly Site As Dictionary(Of String, String), Played As New List(Of String())
     ''' <summary>Each league team's titles on day 120 and day 353, and its wins in the games from day 340 on (the final).</summary>
     Public ReadOnly Titles As New List(Of Integer())
     ''' <summary>Day 363 and the next season's day 1, by PlayerID: team, age and contract years left.</summary>
@@ -52,6 +56,16 @@ Public Class SeasonRun
             Next
             Standings.Add({TeamList.Item(t).Wins, TeamList.Item(t).Losses, iWon, iLost})
         Next
+        For d As Integer = 120 To 296
+            For g As Integer = 1 To ScheduleList(d).Count
+                With ScheduleList(d).Item(g)
+                    If .Home <= League.NumTeams Then Played.Add({"Game" & .GameNo & ".html", TeamList.Item(.Home).GetCityName, TeamList.Item(.Visitor).GetCityName, CStr(.HomeScore), CStr(.VisitorScore)})
+                End With
+            Next
+        Next
+        ' the commissioner publishes the site with the box scores of the season's games
+        Call New commishoffice().loadHTML(webui, TestLeague.Fields("b1", True, "b2", False, "b3", False, "b4", True, "b5", False))
+        Site = Directory.GetFiles(Path.Combine(TestLeague.Saves, "SEASON", "Website"), "*.html").ToDictionary(Function(f) Path.GetFileName(f), Function(f) File.ReadAllText(f))
         RunTo(webui, 353)
         For t As Integer = 1 To League.NumTeams
             Dim iFinal As Integer = 0
@@ -85,8 +99,11 @@ Public Class SeasonRun
         Next
     End Sub
 
-    ''' <summary>Advances or sims until the date is iDay; a day that does not move on three times fails with what the host printed.</summary>
-    Private Shared Sub RunTo(ByVal webui As WebUI, ByVal iDay As Integer)
+    ''' <summary>
+    ''' Advances or sims until the date is iDay, keeping the stage pages shown in oPages; a day that
+    ''' does not move on three times fails with what the host printed.
+    ''' </summary>
+    Friend Shared Sub RunTo(ByVal webui As WebUI, ByVal iDay As Integer, Optional ByVal oPages As HashSet(Of String) = Nothing)
         Dim iStuck As Integer, sOut As String = ""
         Do Until League.GameDate = iDay
             Dim d As Integer = League.GameDate
@@ -95,12 +112,16 @@ Public Class SeasonRun
             Else
                 Dim oNext As Dictionary(Of String, Object) = New sidemenu().loadAdvance(webui, Nothing)
                 If Not CBool(oNext("action")) Then
+                    If oPages IsNot Nothing Then oPages.Add(CStr(oNext("nextpage")))
                     sOut = webui.Execute("go " & CStr(oNext("nextpage")))
                     If StagePages.ContainsKey(CStr(oNext("nextpage"))) Then
                         For Each sButton As String In StagePages(CStr(oNext("nextpage")))
                             sOut &= webui.Execute("press " & sButton)
                         Next
                     End If
+                ElseIf CBool(oNext("reload")) Then
+                    ' the page reloads, and its user menu reads the new day's stage
+                    sOut = webui.Execute("go dashboard.html")
                 End If
             End If
             If League.GameDate = d Then iStuck += 1 Else iStuck = 0
@@ -143,12 +164,52 @@ Public Class SeasonTests
     End Sub
 
     <Fact>
+    Public Sub ThePublishedSiteHoldsABoxScoreForEachGamePlayedAndNoDeadLink()
+        Assert.Equal(League.NumTeams * 41, Run.Played.Count)
+        Assert.All(Run.Played, Sub(g)
+                                   Dim sText As String = Regex.Replace(Run.Site(g(0)), "<[^>]*>", " ")
+                                   Assert.All(g.Skip(1), Sub(s) Assert.Contains(s, sText))
+                               End Sub)
+        Assert.All(Run.Site, Sub(p)
+                                 For Each m As Match In Regex.Matches(p.Value, "href\s*=\s*['""]?([^'""\s>]+)")
+                                     If Not m.Groups(1).Value.StartsWith("http") And Not m.Groups(1).Value.StartsWith("#") Then Assert.True(Run.Site.ContainsKey(m.Groups(1).Value), p.Key & " links to " & m.Groups(1).Value)
+                                 Next
+                             End Sub)
+    End Sub
+
+    <Fact>
     Public Sub TheSeasonsEndStartsTheNextSeason()
         Assert.Equal(Run.FirstSeason + 1, Run.NextSeason)
         ' players who stay with their league team are a year older with a contract year less
         Dim oStayed = Run.Before.Where(Function(b) b.Value(0) >= 1 And b.Value(0) <= League.NumTeams And b.Value(2) >= 2 AndAlso Run.After(b.Key)(0) = b.Value(0)).ToList()
         Assert.True(oStayed.Count > 200, oStayed.Count.ToString())
         Assert.All(oStayed, Sub(b) Assert.Equal({b.Value(1) + 1, b.Value(2) - 1}, {Run.After(b.Key)(1), Run.After(b.Key)(2)}))
+    End Sub
+
+End Class
+
+<Collection("League")>
+Public Class GMOffseasonTests
+
+    ''' <summary>
+    ''' A GM takes the coach hiring, workouts and free agency stages himself, and the development
+    ''' league's draft as he manages his affiliate's lineup: each page's button runs the day as the
+    ''' calendar runs it for the computer teams, so his league passes the development draft (day 108)
+    ''' with the free agents' signings made.
+    ''' </summary>
+    <Fact>
+    Public Sub TheGMsStagePagesRunTheOffseasonDays()
+        Dim oPages As New HashSet(Of String)
+        TestLeague.RemoveSave("GMOFF")
+        Dim webui As WebUI = TestLeague.QuickStartLeague("GMOFF", True)
+        Try
+            TeamList.Item(TeamList.Item(5).AffilID).ManageDLLineup = True
+            SeasonRun.RunTo(webui, 119, oPages)
+            Assert.Subset(oPages, New HashSet(Of String) From {"html/coachhireoffseason.html", "html/workouts.html", "html/freeagentsoffseason.html", "html/dlgdraft.html"})
+            Assert.NotEmpty(g_gameDB.loadDataListSQL("SELECT * FROM Transactions WHERE Day BETWEEN 27 AND 46"))
+        Finally
+            TestLeague.RemoveSave("GMOFF")
+        End Try
     End Sub
 
 End Class

@@ -115,15 +115,15 @@ Friend Module TestLeague
 
     ''' <summary>
     ''' A league made as a user makes one: the quick start through create and create4's functions
-    ''' (abbreviation sName, the user Pat Doe as head coach of team 5), ending at loadleague, which
-    ''' builds and loads the league.
+    ''' (abbreviation sName, the user Pat Doe as head coach of team 5, or its GM with bGM), ending at
+    ''' loadleague, which builds and loads the league.
     ''' </summary>
-    Friend Function QuickStartLeague(ByVal sName As String) As WebUI
+    Friend Function QuickStartLeague(ByVal sName As String, Optional ByVal bGM As Boolean = False) As WebUI
         Dim webui As WebUI = OpenShippedData()
         Call New create().loadQuickStart(webui, Fields("s1", sName))
         Dim oPersona As New create4
         oPersona.loadSavePlayer(webui, Fields("st1", "Pat", "st2", "Doe", "st3", "pw", "i0", 1, "i1", 40, "i2", 1, "i3", 5,
-            "b1", False, "b2", True, "i4", 5, "i5", 5, "i6", 5, "i7", 5, "i8", 5, "i9", 5, "i10", 5, "i11", 5,
+            "b1", bGM, "b2", Not bGM, "i4", 5, "i5", 5, "i6", 5, "i7", 5, "i8", 5, "i9", 5, "i10", 5, "i11", 5,
             "i12", 50, "i13", 50, "i14", 50, "i15", 50, "i16", 50, "i17", 60, "i18", 60, "i19", 60, "i20", 60, "i21", 60))
         oPersona.loadLeague(webui, Nothing)
         Return webui
