@@ -312,22 +312,34 @@ Partial Module modProcesses
 
     ''' <summary>
     ''' Free agency opens for the prospects nobody drafted: they leave the draft pool (TeamID 500)
-    ''' and join FAList asking the league minimum for one or two years.
+    ''' and join FAList asking the league minimum for one or two years. Players without a team who
+    ''' are not on the list yet (a new league's free agents, or those left unsigned since the
+    ''' list was emptied at the season's start) join it asking what they are worth
+    ''' (GetCredDollarValue) for up to five years, fewer as they near 36.
     ''' </summary>
     Public Sub SetupFA()
         Dim i As Integer, j As Integer
         Dim oFreeAgent As clsFA
+        Dim oListed As New HashSet(Of Integer)
 
+        For i = 1 To FAList.Count
+            oListed.Add(FAList.Item(i).PlayerID)
+        Next i
         For i = 1 To PlayerList.Count
             With PlayerList.Item(i)
-                If .TeamID = 500 Then
-                    .TeamID = 0
-                    .LastTeamID = 500
+                If .TeamID = 500 Or (.TeamID = 0 And Not oListed.Contains(.PlayerID)) Then
                     oFreeAgent = New clsFA
                     oFreeAgent.PlayerID = .PlayerID
                     oFreeAgent.BestOffer = 0
-                    oFreeAgent.SalaryDemand = League.GetLeagueMin(0)
-                    oFreeAgent.YearsDemand = If(.Credits >= 630, 2, 1)
+                    If .TeamID = 500 Then
+                        .TeamID = 0
+                        .LastTeamID = 500
+                        oFreeAgent.SalaryDemand = League.GetLeagueMin(0)
+                        oFreeAgent.YearsDemand = If(.Credits >= 630, 2, 1)
+                    Else
+                        oFreeAgent.SalaryDemand = GetCredDollarValue(.PlayerID)
+                        oFreeAgent.YearsDemand = Math.Max(1, Math.Min(5, 36 - .Age))
+                    End If
                     For j = 1 To 136
                         oFreeAgent.SetWillPlayFor(0, j)
                     Next j

@@ -195,7 +195,7 @@ Public Class GMOffseasonTests
     ''' A GM takes the coach hiring, workouts and free agency stages himself, and the development
     ''' league's draft as he manages his affiliate's lineup: each page's button runs the day as the
     ''' calendar runs it for the computer teams (a page that did not would hold the date), so his league
-    ''' passes the development draft (day 108).
+    ''' passes the development draft (day 108), its free agents signed in free agency.
     ''' </summary>
     <Fact>
     Public Sub TheGMsStagePagesRunTheOffseasonDays()
@@ -204,6 +204,11 @@ Public Class GMOffseasonTests
         Dim webui As WebUI = TestLeague.QuickStartLeague("GMOFF", True)
         Try
             TeamList.Item(TeamList.Item(5).AffilID).ManageDLLineup = True
+            SeasonRun.RunTo(webui, 27, oPages)
+            Dim iSigned As Integer = Enumerable.Range(1, League.NumTeams).Sum(Function(t) TeamList.Item(t).NumPlayers)
+            SeasonRun.RunTo(webui, 103, oPages)
+            ' the new league's free agents were on the market and the teams with room signed them
+            Assert.True(Enumerable.Range(1, League.NumTeams).Sum(Function(t) TeamList.Item(t).NumPlayers) > iSigned)
             SeasonRun.RunTo(webui, 119, oPages)
             Assert.Subset(oPages, New HashSet(Of String) From {"html/coachhireoffseason.html", "html/workouts.html", "html/freeagentsoffseason.html", "html/dlgdraft.html"})
         Finally
