@@ -351,7 +351,7 @@ Partial Module modProcesses
 
     ''' <summary>
     ''' Offers of the computer-run teams under FinanceModel 0: each team short of 15 players offers
-    ''' one free agent a day, the best by credits whose demand it can pay from cap room, the mid or
+    ''' one free agent a day (a listed player who has signed elsewhere meanwhile is passed over), the best by credits whose demand it can pay from cap room, the mid or
     ''' the low exception, or (for a player asking little more) the league minimum. Then the day's
     ''' decisions are made.
     ''' </summary>
@@ -384,7 +384,7 @@ Partial Module modProcesses
                     iBest = 0
                     For f = 1 To FAList.Count
                         oFA = FAList.Item(f)
-                        If oFA.GetSalaryOffer(t, 1) = 0 And oFA.GetWillPlayFor(t) > 0 Then
+                        If oFA.GetSalaryOffer(t, 1) = 0 And oFA.GetWillPlayFor(t) > 0 And PlayerList.Item(oFA.PlayerID).TeamID = 0 Then
                             iMin = League.GetLeagueMin(Math.Min(PlayerList.Item(oFA.PlayerID).GetExperience(1), 10))
                             bException = False
                             If t > 64 Then
