@@ -102,7 +102,7 @@ Partial Public Class CEndSeason
             With PlayerList.Item(i)
                 If .TeamID > 0 And .TeamID <= 136 Then
                     .CurrentDemand = Int(GetCredDollarValue(.PlayerID) * (0.9 + .Greed / 500))
-                    If .CurrentDemand > League.GetLeagueMax(Math.Min(.GetExperience(1), 10)) Then .CurrentDemand = League.GetLeagueMax(Math.Min(.GetExperience(1), 10))
+                    If .CurrentDemand > League.GetLeagueMax(.GetExperience(1)) Then .CurrentDemand = League.GetLeagueMax(.GetExperience(1))
                     .MinimumAccepting = Int(.CurrentDemand * (0.75 + .Greed / 400))
                     .YearsDemand = Math.Max(1, Math.Min(5, 36 - .Age))
                     .MinimumYears = Math.Max(1, .YearsDemand - 2)
@@ -147,11 +147,11 @@ Partial Public Class CEndSeason
         Next i
 
         For i = 1 To Math.Min(TeamList.Count, 64)
-            If i > 32 Then TeamList.Item(i).TeamSalary = 0
             If i <= 32 Then
                 TeamList.Item(i).CapStatus = League.SalaryCap - TeamList.Item(i).TeamSalary
             Else
-                TeamList.Item(i).CapStatus = 420000 - TeamList.Item(i).TeamSalary
+                TeamList.Item(i).TeamSalary = 0
+                TeamList.Item(i).CapStatus = 420000
             End If
             TeamList.Item(i).UsedMidException = False
             TeamList.Item(i).UsedLowException = False

@@ -199,27 +199,18 @@ Partial Module modProcesses
         Next i
     End Sub
 
+    ''' <summary>
+    ''' A development or European club lets a player go: HoldRights takes him off the roster and
+    ''' ends his ties; the club's payroll drops by his salary and his contract years are cleared.
+    ''' </summary>
     Private Sub ReleasePlayer(ByVal iPID As Integer)
-        Dim b As Integer, c As Integer
+        Dim b As Integer, iTeam As Integer
 
         With PlayerList.Item(iPID)
-            For b = 1 To 20
-                If TeamList.Item(.TeamID).GetCurrentPlayers(b) = iPID Then
-                    For c = b To 19
-                        TeamList.Item(.TeamID).SetCurrentPlayers(TeamList.Item(.TeamID).GetCurrentPlayers(c + 1), c)
-                    Next c
-                    TeamList.Item(.TeamID).SetCurrentPlayers(0, 20)
-                    TeamList.Item(.TeamID).NumPlayers -= 1
-                    Exit For
-                End If
-            Next b
-            For b = 1 To 15
-                If TeamList.Item(.TeamID).GetDepthChart(b) = iPID Then TeamList.Item(.TeamID).SetDepthChart(0, b)
-            Next b
-            TeamList.Item(.TeamID).TeamSalary -= .GetContractYear(1)
-            .LastTeamID = .TeamID
-            .TeamID = 0
-            .ContractYears = 0
+            iTeam = .TeamID
+            TeamList.Item(iTeam).TeamSalary -= .GetContractYear(1)
+            HoldRights(iPID, iTeam)
+            .LastTeamID = iTeam
             For b = 1 To 7
                 .SetContractYear(0, b)
                 .SetOptionType(0, b)
@@ -351,9 +342,9 @@ Partial Module modProcesses
 
     ''' <summary>
     ''' Offers of the computer-run teams under FinanceModel 0: each team short of 15 players offers
-    ''' one free agent a day (a listed player who has signed elsewhere meanwhile is passed over), the best by credits whose demand it can pay from cap room, the mid or
-    ''' the low exception, or (for a player asking little more) the league minimum. Then the day's
-    ''' decisions are made.
+    ''' one free agent a day (a listed player who has signed elsewhere meanwhile is passed over), the
+    ''' best by credits whose demand it can pay from cap room, the mid or the low exception, or (for
+    ''' a player asking little more) the league minimum. Then the day's decisions are made.
     ''' </summary>
     Public Sub AIFAOffers_fullsalary(ByVal bLoaded As Boolean)
         MakeAIFAOffers(True)
@@ -385,7 +376,7 @@ Partial Module modProcesses
                     For f = 1 To FAList.Count
                         oFA = FAList.Item(f)
                         If oFA.GetSalaryOffer(t, 1) = 0 And oFA.GetWillPlayFor(t) > 0 And PlayerList.Item(oFA.PlayerID).TeamID = 0 Then
-                            iMin = League.GetLeagueMin(Math.Min(PlayerList.Item(oFA.PlayerID).GetExperience(1), 10))
+                            iMin = League.GetLeagueMin(PlayerList.Item(oFA.PlayerID).GetExperience(1))
                             bException = False
                             If t > 64 Then
                                 iPay = If(.CapStatus >= oFA.SalaryDemand, oFA.SalaryDemand, 0)
