@@ -27,6 +27,7 @@ Public Class loadleague
         EmptyBackStack = True
         UserLoaded = iUser
         If UserLoaded = 0 Then
+            MPCommishLogin = True
             webui.GoToPage("commishoffice.html", True)
         Else
             League.TeamLoaded = NonPlayerList.Item(UserLoaded).TeamID

@@ -68,6 +68,32 @@ Public Class CreateLeagueTests
     End Sub
 
     <Fact>
+    Public Sub MultiplayerLeagueWithTwoUsersOffersBothLogins()
+        Dim webui As WebUI = OpenShippedData()
+        Dim sName As String = "M" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Try
+            Call New create().loadMP(webui, Fields("s1", "cpw"))
+            Call New create2().loadContinue(webui, Fields("b1a", True, "b4", False, "b2", False, "b3", False, "i1", 2021, "i2", 16,
+                "b5", False, "b6", False, "b7", False, "b8", False, "b9", True))
+            Call New create3().loadContinue(webui, Fields("s1", sName))
+            Dim oPersona As New create4
+            For t As Integer = 5 To 6
+                oPersona.loadSavePlayer(webui, Fields("st1", If(t = 5, "Pat", "Sam"), "st2", "Doe", "st3", "pw", "i0", 1, "i1", 40, "i2", 1, "i3", t,
+                    "b1", False, "b2", True, "i4", 5, "i5", 5, "i6", 5, "i7", 5, "i8", 5, "i9", 5, "i10", 5, "i11", 5,
+                    "i12", 50, "i13", 50, "i14", 50, "i15", 50, "i16", 50, "i17", 60, "i18", 60, "i19", 60, "i20", 60, "i21", 60))
+            Next
+            oPersona.loadLeague(webui, Nothing)
+
+            Assert.Contains("=== page commishoffice.html", webui.Execute("show"))
+            Dim sLogins As String = webui.Execute("show #ddselectlogin")
+            Assert.Contains("Pat Doe", sLogins)
+            Assert.Contains("Sam Doe", sLogins)
+        Finally
+            RemoveSave(sName)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub QuickStartRefusesAnAbbreviationInUse()
         Dim webui As WebUI = OpenShippedData()
         Dim sName As String = "D" & Guid.NewGuid().ToString("N").Substring(0, 8)
