@@ -35,14 +35,13 @@ Partial Module modProcesses
         ElseIf League.GameDate = 108 Then
             'SELECT ROSTERS (WORKOUTS HAPPEN FIRST IN THE OFF SEASONS)
             bGMSkip = False
-            ' Teams 1 to 32 defer to their affiliate's ManageDLLineup setting, and teams above 64
-            ' always skip. A user on teams 33 to 64 leaves bGMSkip False.
+            ' Teams 1 to 32 defer to their own ManageDLLineup setting (managing the affiliate), and
+            ' teams above 64 always skip. A user on teams 33 to 64 leaves bGMSkip False.
             If UserLoaded > 0 Then
                 If NonPlayerList.Item(UserLoaded).TeamID > 0 Then
                     If NonPlayerList.Item(UserLoaded).TeamID <= 32 Then
                         bGMSkip = True
-                        ' The setting is read from the affiliate team, not the user's own team.
-                        iGMTeamID = TeamList.Item(NonPlayerList.Item(UserLoaded).TeamID).AffilID
+                        iGMTeamID = NonPlayerList.Item(UserLoaded).TeamID
                         If TeamList.Item(iGMTeamID).ManageDLLineup = True And League.AutoOffseason = False Then
                             bGMSkip = False
                         End If

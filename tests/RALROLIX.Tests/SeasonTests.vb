@@ -203,7 +203,7 @@ Public Class GMOffseasonTests
         TestLeague.RemoveSave("GMOFF")
         Dim webui As WebUI = TestLeague.QuickStartLeague("GMOFF", True)
         Try
-            TeamList.Item(TeamList.Item(5).AffilID).ManageDLLineup = True
+            webui.Execute("go depth.html") : webui.Execute("set manage true") : webui.Execute("press MngAffiliate")
             SeasonRun.RunTo(webui, 27, oPages)
             Dim iSigned As Integer = Enumerable.Range(1, League.NumTeams).Sum(Function(t) TeamList.Item(t).NumPlayers)
             SeasonRun.RunTo(webui, 103, oPages)
