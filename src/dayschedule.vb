@@ -98,13 +98,9 @@ Partial Public Class dayschedule
             intCount = 1
             gx = 1
 
-            For i = 1 To ScheduleList(intDay4Sim).Count
-                With ScheduleList(intDay4Sim).Item(i)
                     ' On day 242, league 1 shows the two All-Star contest cards in grids 1 and 2
                     ' instead of games, and gx = 3 leaves grids 3 to 16 to be cleared below. The
-                    ' Results buttons are enabled only once GameDate has passed 242. This branch
-                    ' repeats for every scheduled item that day and draws nothing if the day has
-                    ' no items.
+                    ' Results buttons are enabled only once GameDate has passed 242.
                     If iLgLoaded = 1 And League.GameDate > 242 And intDay4Sim = 242 Then
                         'HAPPY FEB BREAK
                         Dim strGameDisp2 As String = ""
@@ -155,6 +151,8 @@ Partial Public Class dayschedule
                         webui.html("#gamegrid2", If(strGameDisp2, ""), False)
                         gx = 3
                     Else
+                        For i = 1 To ScheduleList(intDay4Sim).Count
+                        With ScheduleList(intDay4Sim).Item(i)
                         ' This check sits before the league filter, so blLoadedIt stays True only
                         ' if every game on the day with both team ids above zero, in any league,
                         ' has two nonzero scores. A zero on either side counts as unplayed here,
@@ -355,9 +353,9 @@ Partial Public Class dayschedule
                                 intCount = 16
                             End If
                         End If
+                        End With
+                        Next
                     End If
-                End With
-            Next
             ' Grids from the first unused one through 16 are emptied so cards from an earlier load
             ' do not stay on screen. If gx passes 16, nothing is cleared.
             intCount = gx

@@ -177,4 +177,34 @@ Public Class EngineTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Day 242 of TestLeague's league, the All-Star break (no games), with the four dunkers and eight
+    ''' shooters CAllStarSetup flags at the end of day 241: the day's sim runs the contests, and the
+    ''' day schedule shows both with their Results, which name each contest's champion.
+    ''' </summary>
+    <Fact>
+    Public Sub TheAllStarContestsShowOnTheirDayWithTheirResults()
+        TestLeague.MakeLeague("ENGASW")
+        TestLeague.AddRosters()
+        Dim webui As WebUI = OpenShippedData()
+        For id As Integer = 1 To 12
+            PlayerList.Item(id).DunkContestant = id <= 4
+            PlayerList.Item(id + 12).ThreeContestant = id <= 8
+        Next
+        League.GameDate = 242
+        ' the development clubs' GM and coach, whom the day's end asks whether they are human
+        NonPlayerList.Add(New clsNonPlayer With {.NonPlayerID = 5, .IsHuman = True})
+        For t As Integer = 33 To 64
+            TeamList.Item(t).GMID = 5 : TeamList.Item(t).SetCoachID(5, 1)
+        Next
+        webui.Execute("go dayschedule.html") : webui.Execute("press SimDays")
+        Assert.Equal(243, League.GameDate)
+        webui.Execute("set iDate 242") : webui.Execute("press DisplayDay")
+        Dim sDay As String = webui.Execute("show #gamegrid1") & webui.Execute("show #gamegrid2")
+        Assert.Matches("(?s)Slam Dunk Contest.*Results.*3-Point Contest.*Results", sDay)
+        Dim Champ = Function(iFirst As Integer, iScore As Func(Of clsPlayer, Integer)) PlayerList.Item(Enumerable.Range(iFirst, If(iFirst = 1, 4, 8)).OrderByDescending(Function(id) iScore(PlayerList.Item(id))).First()).GetLastName
+        Assert.Contains(Champ(1, Function(p) p.DunkScore2), webui.Execute("press ShowDunk") & webui.Execute("show #DunkChamp"))
+        Assert.Contains(Champ(13, Function(p) p.ThreeScore2), webui.Execute("press ShowThree") & webui.Execute("show #3ptChamp"))
+    End Sub
+
 End Class
