@@ -107,6 +107,10 @@ Partial Public Class collegedraft
     End Function
     Public Function loadHumanPick(webui As ElectricUI.WebUI, ByVal jsonObj As Object) As Object
 
+        ' The page sends the prospect the user chose. One no longer on the board (TeamID 500) counts
+        ' as nobody chosen, so SelectPlayer leaves the pick on the clock.
+        HumanPick = CInt(Val(HelperLib.getValueFromJSDataObject(jsonObj, "HumanPick", 0) & ""))
+        If PlayerList.Item(HumanPick) Is Nothing OrElse PlayerList.Item(HumanPick).TeamID <> 500 Then HumanPick = 0
         intPlayerChosen = HumanPick
         SelectPlayer()
 

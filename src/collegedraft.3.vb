@@ -324,8 +324,9 @@ Partial Public Class collegedraft
                         Next
 
                         ' The ID is joined into the SQL text, so single quotes are doubled. Adding
-                        ' an empty string turns a missing ID into an empty string.
-                        queryresults = New SQLite(My.Application.Info.DirectoryPath & "/app/disk/setup_files/historical.db").loadDataListSQL("SELECT  * FROM UniqueIDs WHERE UniqueID = '" & Replace(PlayerList.Item(intPlayerChosen).GetUniqueID & "", "'", "''") & "'")
+                        ' an empty string turns a missing ID into an empty string. Without the
+                        ' historical.db add-on no ID is found.
+                        If fileExists(My.Application.Info.DirectoryPath & "/app/disk/setup_files/historical.db") Then queryresults = New SQLite(My.Application.Info.DirectoryPath & "/app/disk/setup_files/historical.db").loadDataListSQL("SELECT  * FROM UniqueIDs WHERE UniqueID = '" & Replace(PlayerList.Item(intPlayerChosen).GetUniqueID & "", "'", "''") & "'")
                         If queryresults.Count > 0 Then
                             ' Only the first matching row is used.
                             playerjerseys(1) = queryresults(0)("Jersey1")

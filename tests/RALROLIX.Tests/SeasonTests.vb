@@ -28,15 +28,6 @@ Public Class SeasonRun
     Public ReadOnly Before As New Dictionary(Of Integer, Integer()), After As New Dictionary(Of Integer, Integer())
 
     Public Sub New()
-        ' the college draft looks up each pick's jersey numbers in the user's historical.db
-        Dim sHistorical As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "app", "disk", "setup_files", "historical.db")
-        Directory.CreateDirectory(Path.GetDirectoryName(sHistorical))
-        Using cn As New SQLiteConnection("Data Source=" & sHistorical)
-            cn.Open()
-            Using cmd As New SQLiteCommand("CREATE TABLE IF NOT EXISTS UniqueIDs(UniqueID TEXT, Jersey1 INTEGER, Jersey2 INTEGER, Jersey3 INTEGER, Jersey4 INTEGER, Jersey5 INTEGER)", cn)
-                cmd.ExecuteNonQuery()
-            End Using
-        End Using
         TestLeague.RemoveSave("SEASON")
         Dim webui As WebUI = TestLeague.QuickStartLeague("SEASON")
         FirstSeason = League.SeasonID
