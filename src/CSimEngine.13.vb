@@ -54,9 +54,8 @@ Partial Public Class CSimEngine
     End Sub
 
     ''' <summary>
-    ''' Seconds an action takes, drawn from the range the caller picked; a slow pace (1-3) adds a
-    ''' second or two. A league pace adjustment shortens (or, below 0, lengthens) every action by
-    ''' that percentage.
+    ''' Seconds an action takes, drawn from the range the caller picked for the pace. A league pace
+    ''' adjustment shortens (or, below 0, lengthens) every action by that percentage.
     ''' </summary>
     Private Function GetTimeOffClock(ByVal intLow As Integer, ByVal intHigh As Integer) As Integer
         Dim iTime As Integer
@@ -65,7 +64,7 @@ Partial Public Class CSimEngine
             intLow = intHigh
             intHigh = iTime
         End If
-        iTime = RandomRange(intLow, intHigh) + Int((5 - mPossession.OffensePace) / 2)
+        iTime = RandomRange(intLow, intHigh)
         If PaceAdj <> 0 Then iTime = CInt(iTime * (100 - PaceAdj) / 100)
         If iTime < 1 Then iTime = 1
         Return iTime
@@ -138,13 +137,16 @@ Partial Public Class CSimEngine
     End Function
 
     ''' <summary>
-    ''' Pace 1 (slowest) to 5 from the coach's OffPace (1-10). In the last two minutes of the fourth
-    ''' period or overtime a trailing side hurries and a leading side slows down.
+    ''' Pace 1 (slowest) to 5, which the callers spend on the set-up, the bring-up and the passes.
+    ''' Pace 2 gives the sport's hundred or so possessions a side and 3 about a tenth more, so a side
+    ''' runs at 3 in OffPace + 3 of every 30 possessions (the coach's 1-10) and at 2 otherwise; 1, 4
+    ''' and 5 are for the ends of periods. In the last two minutes of the fourth period or overtime
+    ''' a trailing side hurries and a leading side slows down.
     ''' </summary>
     Private Function GetOffensePace() As Integer
         Dim iPace As Integer
         Dim iMargin As Integer
-        iPace = Int((mCoach(mWorking.Possession).OffPace + 1) / 2)
+        iPace = If(RandomRange(1, 30) <= mCoach(mWorking.Possession).OffPace + 3, 3, 2)
         If mWorking.Possession = 0 Then iMargin = mWorking.ScoreHome - mWorking.ScoreAway Else iMargin = mWorking.ScoreAway - mWorking.ScoreHome
         If mWorking.Quarter >= 4 And mWorking.Minutes < 2 Then
             If iMargin < 0 Then

@@ -205,8 +205,9 @@ Partial Public Class gamescreen
 
         ' A pending free throw keeps its flag, so the shot is still taken after the timeout. Any
         ' other play becomes a fresh dead-ball possession; with IsInbounds False,
-        ' ContinuePossession sends it to InboundBall and reruns DeterminePlayStrategy.
-        If TimeOutFlag = True Then
+        ' ContinuePossession sends it to InboundBall and reruns DeterminePlayStrategy. A technical
+        ' just charged is shot first (ShootTech clears its flag) and the timeout taken next step.
+        If TimeOutFlag = True And mPossession.PlayFlag <> "ShootTech" Then
             If mPossession.PlayFlag = "ShootFreeThrow" Then
                 mWorking.IsTimeout = True
             Else

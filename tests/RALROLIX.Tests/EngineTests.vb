@@ -60,6 +60,26 @@ Public Class EngineTests
         Next
     End Sub
 
+    ''' <summary>
+    ''' A game between two sides at the fastest pace and one between two at the slowest each have
+    ''' the sport's possessions a side: attempts + 0.44 x free throws + turnovers - offensive
+    ''' rebounds, the two sides' mean per 48 minutes.
+    ''' </summary>
+    <Fact>
+    Public Sub AGameAtTheFastestOrTheSlowestPaceHasTheSportsPossessions()
+        For Each iPace As Integer In {10, 1}
+            TestLeague.MakeLeague("ENGPACE")
+            TestLeague.AddRosters()
+            For c As Integer = 1 To 4
+                NonPlayerList.Item(c).OffPace = iPace
+            Next
+            Dim oGame As clsSchedule = SimulateTheDaysGame()
+            Dim iOT As Integer = Enumerable.Range(17, 4).Count(Function(i) oGame.GetHomeInc(i) > 0)
+            Dim dPoss As Double = Enumerable.Range(1, 2).Select(Function(t) TeamStatsList.Item(t)).Sum(Function(s) s.TeamFGA + 0.44 * s.TeamFTA + s.TeamTurnovers - s.TeamOffRebounds) / 2
+            Assert.InRange(dPoss * 48 / (48 + 5 * iOT), 90, 110)
+        Next
+    End Sub
+
     <Fact>
     Public Sub AnInjuredStarterIsTakenOffTheFloorAndNeverComesBack()
         TestLeague.MakeLeague("ENGINJ")

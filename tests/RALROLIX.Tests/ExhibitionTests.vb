@@ -90,6 +90,45 @@ Public Class ExhibitionTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The user's coach (home) yells at the referee until he is threatened with a technical, then
+    ''' calls a time-out: the technical is charged once and the time-out taken, and he stays.
+    ''' </summary>
+    <Fact>
+    Public Sub ATechnicalBeforeATimeOutIsChargedOnce()
+        MakeHistorical()
+        Try
+            g_webUI = New WebUI
+            Dim mm As New matchupmaker
+            mm.OnLoadStart(g_webUI, Nothing)
+            mm.loadPageItems(g_webUI, Fields())
+            mm.loadTeams(g_webUI, Fields("year", 1990, "side", 0))
+            mm.loadTeams(g_webUI, Fields("year", 1990, "side", 1))
+            mm.loadShowTeam(g_webUI, Fields("team", 1, "side", 0))
+            mm.loadShowTeam(g_webUI, Fields("team", 2, "side", 1))
+            mm.loadControl(g_webUI, Fields("teamcontrol", 1, "side", 0))
+            mm.loadControl(g_webUI, Fields("teamcontrol", 0, "side", 1))
+            mm.loadAdvanceMM(g_webUI, Fields())
+            ' play stops at each dead ball; the tip and the first possession, then ten complaints
+            ' (the referee threatens at least one of them, the tolerance falling as he goes on)
+            g_webUI.Execute("call loadUpdateOptions {""b1"":true,""b2"":true,""b3"":false,""b4"":false}")
+            g_webUI.Execute("call loadPlay {""bFF"":true}")
+            For i As Integer = 1 To 10
+                g_webUI.Execute("call loadYellRef {""iTeam"":0}")
+            Next
+            g_webUI.Execute("call loadCallTimeOut {""iTeam"":0}")
+            For i As Integer = 1 To 3
+                g_webUI.Execute("call loadPlay {""bFF"":true}")
+            Next
+            Dim sPBP As String = g_webUI.Execute("show #pbptxt")
+            Assert.Contains("Timeout called by", sPBP)
+            Assert.DoesNotContain("has ejected", sPBP)
+        Finally
+            ExhibGame = False
+            File.Delete(Historical)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub MatchupRefusesTheSameClubInTheSameSeason()
         MakeHistorical()
