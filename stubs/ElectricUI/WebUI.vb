@@ -22,7 +22,8 @@
 ' STANDARD INPUT, one action a line (Run); the same lines drive Execute:
 '   set <id> <value>          set a field (any other key is sent as an extra key)
 '   press <Name|n>            press a button: load<Name>(webui, fields as JSON)
-'   call <name> [json|text]   call a function by name: {json} -> (webui, obj); nothing -> (); text -> (String)
+'   call <name> [json|text]   call a function by name: {json} -> (webui, obj); nothing -> (); text -> (String);
+'                             nothing, where a field's data-argfor="name ..." names it -> (that field's value)
 '   link <n>                  follow link n       links  list every link
 '   go <page.html>            navigate            show [#id]  print the page (or one element in full)
 '   modal <playerID>          open the playercard close  close it
@@ -634,7 +635,11 @@ Namespace ElectricUI
             Dim target As Object = Nothing
             Dim mi As MethodInfo
             Dim args As Object()
-            If rest.StartsWith("{") Then
+            Dim fieldId = If(rest = "", ArgField(name), Nothing)
+            If fieldId IsNot Nothing Then
+                mi = FindFunction(name, 1, target)
+                args = New Object() {CStr(FieldValues()(fieldId))}
+            ElseIf rest.StartsWith("{") Then
                 mi = FindFunction(name, 2, target)
                 Try
                     args = New Object() {Me, Json.Parse(rest)}
@@ -654,7 +659,7 @@ Namespace ElectricUI
                 args = New Object() {rest}
             End If
             If mi Is Nothing Then
-                Print("no function " & name & " taking " & If(rest.StartsWith("{"), "(webui, jsonObj)", If(rest = "", "()", "(String)")) & " on " & PageLabel())
+                Print("no function " & name & " taking " & If(rest.StartsWith("{"), "(webui, jsonObj)", If(rest = "" AndAlso fieldId Is Nothing, "()", "(String)")) & " on " & PageLabel())
                 Return
             End If
             Invoke(target, mi, args)
@@ -683,6 +688,16 @@ Namespace ElectricUI
                 Print(mi.Name & " returned: " & Clip(text, 3000))
             End If
         End Sub
+
+        ''' <summary>The id of the field whose data-argfor names the function, as the page's script hands it that field's value.</summary>
+        Private Function ArgField(name As String) As String
+            SyncLock mDocLock
+                Dim t = {mDoc, mModalDoc}.Where(Function(d) d IsNot Nothing).SelectMany(Function(d) Tokenize(d)).FirstOrDefault(
+                    Function(x) x.Attrs.ContainsKey("id") AndAlso x.Attrs.ContainsKey("data-argfor") AndAlso
+                                x.Attrs("data-argfor").Split(" "c).Contains(name, StringComparer.OrdinalIgnoreCase))
+                Return If(t Is Nothing, Nothing, t.Attrs("id"))
+            End SyncLock
+        End Function
 
         ''' <summary>A public method of the page handler, else its includes, else the open modal.</summary>
         Private Function FindFunction(name As String, argc As Integer, ByRef target As Object) As MethodInfo

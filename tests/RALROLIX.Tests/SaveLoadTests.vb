@@ -1,7 +1,7 @@
 ''' <summary>
 ''' Saving a league with modBinary's StoreBinary and loading it back with CleanStructure and
 ''' LoadGameBinary, on TestLeague's league (the quick start cannot build one yet); Save As's check
-''' of the name; Continue and restoring a backup, on a quick-start league.
+''' of an empty name through the page host; Continue and restoring a backup, on a quick-start league.
 ''' </summary>
 <Collection("League")>
 Public Class SaveLoadTests
@@ -127,10 +127,15 @@ Public Class SaveLoadTests
 
     <Fact>
     Public Sub SaveAsRefusesAnEmptyName()
-        Dim oResult As Object = New inc_saveas().validate("")
-        Assert.False(oResult.ok)
-        Assert.False(oResult.retry)
-        Assert.Equal("Please enter a file name.", oResult.msg)
+        TestLeague.MakeLeague("SLEMPTY")
+        Dim webui As WebUI = OpenShippedData()
+        Try
+            ' the Save-As box's name field left empty, as a user calls its check
+            webui.Execute("go help.html")
+            Assert.Contains("""ok"":false,""retry"":false,""msg"":""Please enter a file name.""", webui.Execute("call validate"))
+        Finally
+            RemoveSave("SLEMPTY")
+        End Try
     End Sub
 
 End Class
