@@ -16,7 +16,7 @@ Public Class SeasonRun
         {"html/dlgdraft.html", {"EndDraft"}}}
 
     Public ReadOnly FirstSeason As Integer, NextSeason As Integer
-    ''' <summary>After the next season's draft, for each Draft row: its team, the player's team, and whether that roster holds him.</summary>
+    ''' <summary>After the next season's draft, for each Draft row: its team (after the trades recorded of the player), the player's team, and whether that roster holds him.</summary>
     Public ReadOnly Drafted As New List(Of Tuple(Of Integer, Integer, Boolean))
     ''' <summary>Day 297, for each league team: wins, losses, and the games it won and lost in the schedule of days 120 to 296.</summary>
     Public ReadOnly Standings As New List(Of Integer())
@@ -83,11 +83,18 @@ Public Class SeasonRun
         RunTo(webui, 1)
         Snapshot(After)
         NextSeason = League.SeasonID
-        ' the rookie class made on day 119 is drafted on the new season's day 9
+        ' the rookie class made on day 119 is drafted on the new season's day 9; the draft's End moves to day 11
         RunTo(webui, 11)
+        ' computer teams may trade a drafted player between the draft's picks: each trade is recorded
+        ' for its two teams in turn, and the player goes from the one that held him to the other
+        Dim oTrades As List(Of clsTransaction) = Enumerable.Range(1, TransactionList.Count).Select(Function(i) TransactionList.Item(i)).Where(Function(t) t.Season = League.SeasonID AndAlso t.GetAction.Contains(" trade <a playerID=")).ToList()
         For Each row In g_gameDB.loadDataListSQL("SELECT PlayerID, TeamID FROM Draft WHERE SeasonID = " & League.SeasonID)
             Dim p As clsPlayer = Enumerable.Range(1, PlayerList.Count).Select(Function(i) PlayerList.Item(i)).First(Function(x) x.GetUniqueID = CStr(row("PlayerID")))
-            Drafted.Add(Tuple.Create(CInt(row("TeamID")), p.TeamID, Enumerable.Range(1, 20).Any(Function(k) TeamList.Item(p.TeamID).GetCurrentPlayers(k) = p.PlayerID)))
+            Dim iTeam As Integer = CInt(row("TeamID"))
+            For k As Integer = 0 To oTrades.Count - 2 Step 2
+                If oTrades(k).GetAction.Contains("playerID=" & p.PlayerID & " ") Then iTeam = If(iTeam = oTrades(k).TeamID, oTrades(k + 1).TeamID, oTrades(k).TeamID)
+            Next
+            Drafted.Add(Tuple.Create(iTeam, p.TeamID, Enumerable.Range(1, 20).Any(Function(k) TeamList.Item(p.TeamID).GetCurrentPlayers(k) = p.PlayerID)))
         Next
     End Sub
 
