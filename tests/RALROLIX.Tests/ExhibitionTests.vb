@@ -65,21 +65,31 @@ Public Class ExhibitionTests
         Return CInt(Text.RegularExpressions.Regex.Match(webui.Execute("show #" & sId).Replace("#" & sId, ""), "\d+").Value)
     End Function
 
+    ''' <summary>
+    ''' The matchup page with the 1990 clubs 1 (home) and 2 shown, the home side's control iHomeControl
+    ''' (the visitors' the computer's), and the game started; returns each loadShowTeam's "ok".
+    ''' </summary>
+    Private Shared Function StartMatchup(ByVal iHomeControl As Integer) As Boolean()
+        g_webUI = New WebUI
+        Dim mm As New matchupmaker
+        mm.OnLoadStart(g_webUI, Nothing)
+        mm.loadPageItems(g_webUI, Fields())
+        mm.loadTeams(g_webUI, Fields("year", 1990, "side", 0))
+        mm.loadTeams(g_webUI, Fields("year", 1990, "side", 1))
+        Dim bShown() As Boolean = {CBool(mm.loadShowTeam(g_webUI, Fields("team", 1, "side", 0))("ok")), CBool(mm.loadShowTeam(g_webUI, Fields("team", 2, "side", 1))("ok"))}
+        mm.loadControl(g_webUI, Fields("teamcontrol", iHomeControl, "side", 0))
+        mm.loadControl(g_webUI, Fields("teamcontrol", 0, "side", 1))
+        mm.loadAdvanceMM(g_webUI, Fields())
+        Return bShown
+    End Function
+
     <Fact>
     Public Sub MatchupPlaysToAFinalScore()
         MakeHistorical()
         Try
-            g_webUI = New WebUI
-            Dim mm As New matchupmaker
-            mm.OnLoadStart(g_webUI, Nothing)
-            mm.loadPageItems(g_webUI, Fields())
-            mm.loadTeams(g_webUI, Fields("year", 1990, "side", 0))
-            mm.loadTeams(g_webUI, Fields("year", 1990, "side", 1))
-            Assert.False(mm.loadShowTeam(g_webUI, Fields("team", 1, "side", 0))("ok"))
-            Assert.True(mm.loadShowTeam(g_webUI, Fields("team", 2, "side", 1))("ok"))
-            mm.loadControl(g_webUI, Fields("teamcontrol", 0, "side", 0))
-            mm.loadControl(g_webUI, Fields("teamcontrol", 0, "side", 1))
-            mm.loadAdvanceMM(g_webUI, Fields())
+            Dim bShown() As Boolean = StartMatchup(0)
+            Assert.False(bShown(0))
+            Assert.True(bShown(1))
             Assert.Equal(0, GamePlayType)
             PlayToTheEnd(g_webUI)
             Dim iHome As Integer = Score(g_webUI, "homescore"), iAway As Integer = Score(g_webUI, "awayscore")
@@ -98,17 +108,7 @@ Public Class ExhibitionTests
     Public Sub ATechnicalBeforeATimeOutIsChargedOnce()
         MakeHistorical()
         Try
-            g_webUI = New WebUI
-            Dim mm As New matchupmaker
-            mm.OnLoadStart(g_webUI, Nothing)
-            mm.loadPageItems(g_webUI, Fields())
-            mm.loadTeams(g_webUI, Fields("year", 1990, "side", 0))
-            mm.loadTeams(g_webUI, Fields("year", 1990, "side", 1))
-            mm.loadShowTeam(g_webUI, Fields("team", 1, "side", 0))
-            mm.loadShowTeam(g_webUI, Fields("team", 2, "side", 1))
-            mm.loadControl(g_webUI, Fields("teamcontrol", 1, "side", 0))
-            mm.loadControl(g_webUI, Fields("teamcontrol", 0, "side", 1))
-            mm.loadAdvanceMM(g_webUI, Fields())
+            StartMatchup(1)
             ' play stops at each dead ball; the tip and the first possession, then ten complaints
             ' (the referee threatens at least one of them, the tolerance falling as he goes on)
             g_webUI.Execute("call loadUpdateOptions {""b1"":true,""b2"":true,""b3"":false,""b4"":false}")
