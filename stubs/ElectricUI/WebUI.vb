@@ -677,7 +677,7 @@ Namespace ElectricUI
             If result Is Nothing Then
                 Print(mi.Name & " returned nothing")
             ElseIf TypeOf result Is String Then
-                Print(mi.Name & " returned: " & Clip(CStr(result), 3000))
+                Print(mi.Name & " returned: " & CStr(result))
             Else
                 Dim text As String
                 Try
@@ -685,7 +685,7 @@ Namespace ElectricUI
                 Catch
                     text = result.ToString()
                 End Try
-                Print(mi.Name & " returned: " & Clip(text, 3000))
+                Print(mi.Name & " returned: " & text)
             End If
         End Sub
 
