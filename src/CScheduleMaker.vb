@@ -4,7 +4,8 @@ Option Explicit On
 ''' <summary>
 ''' Builds the season's games into ScheduleList the way CPlayoffScheduleMaker adds the playoffs:
 ''' the summer league (days 14 to 23, tournament slots on 24 to 26), the regular season of the
-''' league (120 to 296, without the All-Star break 242 to 244), the development league (120 to 296),
+''' league (120 to 296, without the All-Star break 242 to 244, which holds the rookie game 503-504
+''' on 243 from 20 teams on and the All-Star game 501-502 on 244), the development league (120 to 296),
 ''' and with foreign leagues the European leagues on weekdays up to 334 and the cup groups on the
 ''' weekend days (day mod 7 of 5 or 6). Cup fixtures of the second group stage (226 to 262) carry
 ''' the placeholders 1025-1040 and 2033-2048 that UpdateCup replaces on day 206.
@@ -40,6 +41,8 @@ Public Class CScheduleMaker
         Else
             MakeRoundRobin(TeamRange(1, League.NumTeams), 82, 120, 296, 1)
         End If
+        If League.NumTeams >= 20 Then AddGame(243, 503, 504)
+        AddGame(244, 501, 502)
 
         'Development league
         If TeamList.Count >= 64 Then MakeRoundRobin(TeamRange(33, 64), 50, 120, 296, 0)

@@ -418,12 +418,12 @@ Partial Public Class CSimEngine
                 'determine stadium attendance
                 For idx = 1 To ScheduleList(League.GameDate).Count
                     ' VB's And binds tighter than Or, so this reads as (home and visitor both
-                    ' match) Or (the entry's Home is above 500 and the home team ID is above 32).
-                    ' In that second case the first entry with Home above 500 is taken, whoever
-                    ' the visitor is.
+                    ' match) Or (the entry's Home is above 500 and the game is a GameType 6 squad
+                    ' game). In that second case the first entry with Home above 500 is taken,
+                    ' whoever the visitor is.
                     If (ScheduleList(League.GameDate).Item(idx).Home = mTeam(0).TeamID) _
                     And (ScheduleList(League.GameDate).Item(idx).Visitor = mTeam(1).TeamID) _
-                    Or (ScheduleList(League.GameDate).Item(idx).Home > 500 And mTeam(0).TeamID > 32) Then
+                    Or (ScheduleList(League.GameDate).Item(idx).Home > 500 And GameType = 6) Then
                         'saves total score, individual player points and POG
                         ScheduleList(League.GameDate).Item(idx).HomeScore = mWorking.ScoreHome
                         ScheduleList(League.GameDate).Item(idx).VisitorScore = mWorking.ScoreAway

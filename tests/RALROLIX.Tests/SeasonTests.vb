@@ -2,8 +2,9 @@
 ''' A quick-start league (its user the head coach of team 5) taken from its first day through a
 ''' whole season into the next season's draft as the user takes it: the side menu's Advance, the page a stage
 ''' opens and its button, and the day schedule's Sim on the days that are played. On the way it
-''' keeps what the tests check: the draft, the standings and the web site when the regular season
-''' ends, the playoffs' end, and the players before and after the season's end.
+''' keeps what the tests check: the All-Star break's games and awards, the draft, the standings and
+''' the web site when the regular season ends, the playoffs' end, and the players before and after
+''' the season's end.
 ''' </summary>
 Public Class SeasonRun
 
@@ -16,6 +17,8 @@ Public Class SeasonRun
         {"html/dlgdraft.html", {"EndDraft"}}}
 
     Public ReadOnly FirstSeason As Integer, NextSeason As Integer
+    ''' <summary>Day 245: the games of days 243 and 244 whose home is a squad (day, home, visitor, home and visiting score), and the season's award names.</summary>
+    Public ReadOnly AllStar As New List(Of Integer()), Awards As New List(Of String)
     ''' <summary>After the next season's draft, for each Draft row: its team (after the trades recorded of the player), the player's team, and whether that roster holds him.</summary>
     Public ReadOnly Drafted As New List(Of Tuple(Of Integer, Integer, Boolean))
     ''' <summary>Day 297, for each league team: wins, losses, and the games it won and lost in the schedule of days 120 to 296.</summary>
@@ -33,6 +36,15 @@ Public Class SeasonRun
         FirstSeason = League.SeasonID
         RunTo(webui, 120)
         Dim iTitles() As Integer = Enumerable.Range(1, League.NumTeams).Select(Function(t) TeamList.Item(t).TeamChampionships).ToArray()
+        RunTo(webui, 245)
+        For d As Integer = 243 To 244
+            For g As Integer = 1 To ScheduleList(d).Count
+                With ScheduleList(d).Item(g)
+                    If .Home > 500 Then AllStar.Add({d, .Home, .Visitor, .HomeScore, .VisitorScore})
+                End With
+            Next
+        Next
+        Awards.AddRange(g_gameDB.loadDataListSQL("SELECT Season, AwardName FROM Awards").Where(Function(r) CInt(r("Season")) = League.SeasonID).Select(Function(r) CStr(r("AwardName"))))
         RunTo(webui, 297)
         For t As Integer = 1 To League.NumTeams
             Dim iWon As Integer = 0, iLost As Integer = 0
@@ -137,6 +149,14 @@ Public Class SeasonTests
 
     Public Sub New(ByVal oRun As SeasonRun)
         Run = oRun
+    End Sub
+
+    <Fact>
+    Public Sub TheAllStarBreakPlaysTheRookieAndAllStarGamesAndNamesTheirMVPs()
+        Assert.Equal({"243: 503-504", "244: 501-502"}, Run.AllStar.Select(Function(g) g(0) & ": " & g(1) & "-" & g(2)).ToArray())
+        Assert.All(Run.AllStar, Sub(g) Assert.True(g(3) > 0 And g(4) > 0))
+        Assert.Single(Run.Awards, "All-Star Game MVP")
+        Assert.Single(Run.Awards, "Rookie/Sophmore Game MVP")
     End Sub
 
     <Fact>
