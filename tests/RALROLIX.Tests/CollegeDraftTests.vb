@@ -10,9 +10,10 @@ Public Class CollegeDraftTests
     ''' <summary>
     ''' A quick-start league (Pat Doe, GM of team 5) whose small rookie class, made by the rookie
     ''' generator, becomes the draft pool at the season's end; the calendar runs on to the draft, and
-    ''' Skip to your pick lets the computer teams pick until the user's team is on the clock.
+    ''' Skip to your pick lets the computer teams pick until the user's team is on the clock. There
+    ''' oCheck gets the page and the user's team; then the draft is ended and the league removed.
     ''' </summary>
-    Private Shared Function OnTheClock(ByVal sName As String) As WebUI
+    Private Shared Sub OnTheClock(ByVal sName As String, ByVal oCheck As Action(Of WebUI, Integer))
         Dim oGen As New CRookieGen
         Directory.CreateDirectory(Path.GetDirectoryName(Historical))
         File.Delete(Historical)
@@ -26,8 +27,14 @@ Public Class CollegeDraftTests
         webui.Execute("go collegedraft.html")
         webui.Execute("press StartDraft")
         webui.Execute("press SkipPick")
-        Return webui
-    End Function
+        Try
+            oCheck(webui, NonPlayerList.Item(UserLoaded).TeamID)
+        Finally
+            webui.Execute("press ForcePause")
+            webui.Execute("press EndDraft")
+            RemoveSave(sName)
+        End Try
+    End Sub
 
     Private Shared Function Drafted(ByVal sWhere As String) As List(Of Dictionary(Of String, Object))
         Return g_gameDB.loadDataListSQL("SELECT * FROM Draft WHERE SeasonID = " & League.SeasonID & sWhere)
@@ -35,9 +42,7 @@ Public Class CollegeDraftTests
 
     <Fact>
     Public Sub YourPickDraftsTheChosenProspectOntoTheUsersTeam()
-        Dim webui As WebUI = OnTheClock("HPICK")
-        Try
-            Dim iTeam As Integer = NonPlayerList.Item(UserLoaded).TeamID
+        OnTheClock("HPICK", Sub(webui, iTeam)
             Dim oChosen As clsPlayer = Enumerable.Range(1, PlayerList.Count).Select(Function(i) PlayerList.Item(i)).First(Function(p) p.TeamID = 500)
             webui.Execute("set HumanPick " & oChosen.PlayerID)
             webui.Execute("press HumanPick")
@@ -45,18 +50,12 @@ Public Class CollegeDraftTests
             Assert.Contains(oChosen.PlayerID, Enumerable.Range(1, TeamList.Item(iTeam).NumPlayers).Select(Function(k) TeamList.Item(iTeam).GetCurrentPlayers(k)))
             Assert.Equal(iTeam, CInt(Assert.Single(Drafted(" AND PlayerID = '" & oChosen.GetUniqueID & "'"))("TeamID")))
             Assert.False(File.Exists(Historical))
-        Finally
-            webui.Execute("press ForcePause")
-            webui.Execute("press EndDraft")
-            RemoveSave("HPICK")
-        End Try
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub YourPickWithNobodyOrATakenProspectChosenDraftsNobody()
-        Dim webui As WebUI = OnTheClock("HREFUSE")
-        Try
-            Dim iTeam As Integer = NonPlayerList.Item(UserLoaded).TeamID
+        OnTheClock("HREFUSE", Sub(webui, iTeam)
             Dim iRoster As Integer = TeamList.Item(iTeam).NumPlayers
             Dim iPicks As Integer = Drafted("").Count
             Dim oTaken As clsPlayer = Enumerable.Range(1, PlayerList.Count).Select(Function(i) PlayerList.Item(i)).First(Function(p) p.GetUniqueID = CStr(Drafted(" AND Pick = 1")(0)("PlayerID")))
@@ -67,11 +66,7 @@ Public Class CollegeDraftTests
             Assert.Equal(iTakenBy, oTaken.TeamID)
             Assert.Equal(iRoster, TeamList.Item(iTeam).NumPlayers)
             Assert.Equal(iPicks, Drafted("").Count)
-        Finally
-            webui.Execute("press ForcePause")
-            webui.Execute("press EndDraft")
-            RemoveSave("HREFUSE")
-        End Try
+        End Sub)
     End Sub
 
 End Class
