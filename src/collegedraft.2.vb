@@ -22,8 +22,10 @@ Partial Public Class collegedraft
         Dim sHTML As String
         DraftClockTimer.Enabled = False
         bCPUFinish = False
-        ' bSkipping stays True until the loop ends.
-        bSkipping = True
+        ' bSkipping stays True until the loop ends. It is set once a pick the clock is making has ended.
+        SyncLock oPickLock
+            bSkipping = True
+        End SyncLock
         g_webUI.executeJavaScript("vbCPUfinishN()")
         g_webUI.executeJavaScript("vbCPUpickN()")
 
@@ -99,8 +101,10 @@ Partial Public Class collegedraft
     End Function
     Public Function loadCPUPick(webui As ElectricUI.WebUI, ByVal jsonObj As Object) As Object
 
-        intPlayerChosen = CInt(iCPUPick)
-        SelectPlayer()
+        SyncLock oPickLock
+            intPlayerChosen = CInt(iCPUPick)
+            SelectPlayer()
+        End SyncLock
 
         Return Nothing
 
@@ -109,10 +113,12 @@ Partial Public Class collegedraft
 
         ' The page sends the prospect the user chose. One no longer on the board (TeamID 500) counts
         ' as nobody chosen, so SelectPlayer leaves the pick on the clock.
-        HumanPick = CInt(Val(HelperLib.getValueFromJSDataObject(jsonObj, "HumanPick", 0) & ""))
-        If PlayerList.Item(HumanPick) Is Nothing OrElse PlayerList.Item(HumanPick).TeamID <> 500 Then HumanPick = 0
-        intPlayerChosen = HumanPick
-        SelectPlayer()
+        SyncLock oPickLock
+            HumanPick = CInt(Val(HelperLib.getValueFromJSDataObject(jsonObj, "HumanPick", 0) & ""))
+            If PlayerList.Item(HumanPick) Is Nothing OrElse PlayerList.Item(HumanPick).TeamID <> 500 Then HumanPick = 0
+            intPlayerChosen = HumanPick
+            SelectPlayer()
+        End SyncLock
 
         Return Nothing
 
@@ -168,8 +174,11 @@ Partial Public Class collegedraft
         sHTML = sHTML & "</div>"
         sHTML = sHTML & "</div>"
         g_webUI.html("#displaymiddlesmallboard", sHTML & "")
-        ' This is set before the loop and left True afterwards; loadSkipPick clears it.
-        bCPUFinish = True
+        ' This is set before the loop, once a pick the clock is making has ended, and left True
+        ' afterwards; loadSkipPick clears it.
+        SyncLock oPickLock
+            bCPUFinish = True
+        End SyncLock
         bSkipping = False
         ' Teams 1 to 30 are marked computer-run so the loop below never stops for a human team.
         ' bHumanTeam must reach index 30.

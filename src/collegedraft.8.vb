@@ -12,6 +12,8 @@ Partial Public Class collegedraft
     Dim TickerList4(65) As String
     Dim iOrigTeamPicks(33) As Integer
     Dim PickValue(64) As Integer
+    ' Held by the clock's computer pick and by the page's pick calls, so one pick ends before another starts.
+    Dim oPickLock As New Object
 
     ''' <summary>
     ''' A prospect as the draft sees him, copied from PlayerList in OnLoadEnd.
@@ -67,31 +69,38 @@ Partial Public Class collegedraft
     ''' <summary>
     ''' One tick is one second of the pick clock. A computer team picks once its thinking time
     ''' (iCPUPickTime) has passed; for a human team the clock stops at 0:00 and waits for his pick.
+    ''' The tick runs on a pool thread, so it picks only while no pick from the page is under way.
     ''' </summary>
     Private Sub OnDraftClockTimerEvent(ByVal source As Object, ByVal e As Timers.ElapsedEventArgs)
         Dim sClock As String
         Dim iRoundTime As Integer
 
-        If bDraftIsPaused Or Not bDraftIsGoing Or bCPUFinish Or bSkipping Then Exit Sub
-        If intPick < 1 Or intPick > League.NumTeams * 2 Then Exit Sub
+        ' A tick that comes while a pick made from the page holds the lock waits for the next one.
+        If Not Threading.Monitor.TryEnter(oPickLock) Then Exit Sub
+        Try
+            If bDraftIsPaused Or Not bDraftIsGoing Or bCPUFinish Or bSkipping Then Exit Sub
+            If intPick < 1 Or intPick > League.NumTeams * 2 Then Exit Sub
 
-        DraftClockTimer.Enabled = False
-        If CollegeDraftRound = 1 Then iRoundTime = 300 Else iRoundTime = 120
-        If intQSeconds > 0 Then intQSeconds = intQSeconds - 1
-        intMinutes = Int(intQSeconds / 60)
-        intSeconds = intQSeconds - intMinutes * 60
-        iClockCounter = intQSeconds
+            DraftClockTimer.Enabled = False
+            If CollegeDraftRound = 1 Then iRoundTime = 300 Else iRoundTime = 120
+            If intQSeconds > 0 Then intQSeconds = intQSeconds - 1
+            intMinutes = Int(intQSeconds / 60)
+            intSeconds = intQSeconds - intMinutes * 60
+            iClockCounter = intQSeconds
 
-        sClock = "<label style='font-family:League Spartan; font-size:40px; color:white'>" & intMinutes & ":" & Format(intSeconds, "00") & "</label>"
-        g_webUI.html("#displayboardclock", sClock, False)
-        g_webUI.html("#displaybottomclock", sClock, False)
+            sClock = "<label style='font-family:League Spartan; font-size:40px; color:white'>" & intMinutes & ":" & Format(intSeconds, "00") & "</label>"
+            g_webUI.html("#displayboardclock", sClock, False)
+            g_webUI.html("#displaybottomclock", sClock, False)
 
-        If Not bHumanTeam(intOrder(intPick)) And (iRoundTime - intQSeconds >= iCPUPickTime Or intQSeconds = 0) And Not bCPUFinish And Not bSkipping Then
-            intPlayerChosen = CInt(iCPUPick)
-            SelectPlayer()
-        End If
+            If Not bHumanTeam(intOrder(intPick)) And (iRoundTime - intQSeconds >= iCPUPickTime Or intQSeconds = 0) And Not bCPUFinish And Not bSkipping Then
+                intPlayerChosen = CInt(iCPUPick)
+                SelectPlayer()
+            End If
 
-        If bDraftIsGoing Then DraftClockTimer.Enabled = True
+            If bDraftIsGoing Then DraftClockTimer.Enabled = True
+        Finally
+            Threading.Monitor.Exit(oPickLock)
+        End Try
     End Sub
 
     ''' <summary>
