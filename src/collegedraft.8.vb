@@ -92,7 +92,7 @@ Partial Public Class collegedraft
             g_webUI.html("#displayboardclock", sClock, False)
             g_webUI.html("#displaybottomclock", sClock, False)
 
-            If Not bHumanTeam(intOrder(intPick)) And (iRoundTime - intQSeconds >= iCPUPickTime Or intQSeconds = 0) And Not bCPUFinish And Not bSkipping Then
+            If Not bHumanTeam(intOrder(intPick)) And (iRoundTime - intQSeconds >= iCPUPickTime Or intQSeconds = 0) Then
                 intPlayerChosen = CInt(iCPUPick)
                 SelectPlayer()
             End If
