@@ -285,7 +285,7 @@ Public Class CAllStarSetup
                     If PlayerList.Item(j).GetExperience(1) = 0 And PlayerList.Item(j).TimeInjured = 0 Then
                         Check = False
 
-                        If PlayerList.Item(j).Position = i Then
+                        If PlayerList.Item(j).Position = i Or i > 10 Then
                             Check = True
                         Else
                             Check = False
@@ -522,7 +522,7 @@ Public Class CAllStarSetup
                     If PlayerList.Item(j).GetExperience(1) = 1 And PlayerList.Item(j).TimeInjured = 0 Then
                         Check = False
 
-                        If PlayerList.Item(j).Position = i Then
+                        If PlayerList.Item(j).Position = i Or i > 10 Then
                             Check = True
                         Else
                             Check = False
