@@ -886,7 +886,7 @@ Partial Public Class CEndSeason
                         .GMPlayoffs = 0
                         .GMTitles = 0
                         .GMWinSeasons = 0
-                        .Greed = Int(PlayerList.Item(Counter).Greed / 10)
+                        .Greed = Int(RandomRange(1, 100) / 10)
                         .IsHuman = False
 
                         ' The reused slot keeps its NonPlayerID but gets a new UniqueNPID below.
@@ -902,7 +902,7 @@ Partial Public Class CEndSeason
                             .OffPace = RandomRange(5, 10)
                         End If
                         Randnum = RandomRange(1, 100)
-                        .Personality = PlayerList.Item(Counter).Personality
+                        .Personality = Int(Randnum / 10)
                         .PlayerPref = RandomRange(2, 9)
                         .Rotation = RandomRange(2, 9)
                         For I = 1 To 136
