@@ -96,7 +96,7 @@ Partial Public Class CEndSeason
                 ElseIf TeamList.Item(i).OwnerWin = 5 Then
 
                     ' OwnerWin 5 demands a top-three seed and at least a .650 win pct.
-                    If (TeamList.Item(i).PlayoffSeed = 0 Or TeamList.Item(i).PlayoffSeed > 3) And TeamList.Item(i).WinPct / 1000 < 0.65 Then
+                    If TeamList.Item(i).PlayoffSeed > 3 And TeamList.Item(i).WinPct / 1000 < 0.65 Then
                         intFA = 1
                     ElseIf TeamList.Item(i).PlayoffSeed = 0 And (TeamList.Item(i).WinPct / 1000 < 0.65 And TeamList.Item(i).WinPct / 1000 >= 0.4) Then
                         intFA = 2
