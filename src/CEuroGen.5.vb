@@ -715,6 +715,7 @@ Partial Public Class CEuroGen
 
   'Free Agents
   teamCounter = 1
+  levelCounter = 2
   ' Creates 48 unattached general managers with country Ids in fixed blocks: loop indices 1-2 get
   ' Id 2, 3-4 get Id 3, and so on up to 47-48, which get Id 25. The block sizes add up to 48, so
   ' changing the count means changing the table with it.
@@ -909,7 +910,7 @@ Partial Public Class CEuroGen
       Else
        tempArray(3) = Int(((95 - .GetEvalDef) / pointsCounter) * 100)
       End If
-      ModGlobals.RandomRange(1, 100 - tempArray(1) - tempArray(3) - 10)
+      addChance = ModGlobals.RandomRange(1, 100 - tempArray(1) - tempArray(3) - 10)
       If .GetEvalOff + Int((addChance / 100) * pointsCounter) <= 95 Then
        tempArray(2) = addChance
       Else
