@@ -2803,7 +2803,7 @@ Public Class CFictional
         For lp = 1 To NonPlayerList.Count
             If Not NonPlayerList.Item(lp).IsHuman Then
                 With NonPlayerList.Item(lp)
-                    .SetFirstName(GetFirstName(True, "US", 0))
+                    .SetFirstName(GetFirstName(True, "US", .Gender))
                     .SetLastName(GetLastName(True, "US"))
                     ' Portrait ranges match creation: male from 1, female from 1000.
                     If .Gender = 0 Then
