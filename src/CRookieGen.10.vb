@@ -184,7 +184,7 @@ Partial Public Class CRookieGen
 
                 .SetDefender(Int((dblSPG + dblBPG) / 4 * 50) + RandomRange(30, 50), 2)
 
-                If .GetDefender(1) > 100 Then .SetDefender(RandomRange(97, 100), 2)
+                If .GetDefender(2) > 100 Then .SetDefender(RandomRange(97, 100), 2)
 
                 tmpFactor = RandomRange(90, 110) / 100
                 dblBaseline = GetBaseline(iPos, "PF") * tmpFactor
