@@ -606,7 +606,7 @@ Partial Public Class CRookieGen
                 .SetHandling(RandomRange(49, 50), 2)
             ElseIf nRand <= 70 Then
                 'Handling 51-52 15%
-                .SetHandling(RandomRange(51, 44), 2)
+                .SetHandling(RandomRange(51, 52), 2)
             ElseIf nRand <= 85 Then
                 'Handling 55-58 15%
                 .SetHandling(RandomRange(55, 58), 2)
