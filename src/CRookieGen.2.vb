@@ -277,7 +277,6 @@ Partial Public Class CRookieGen
                     Else
                         .SetScoring(RandomRange(70, 81), 2)
                     End If
-                    .SetScoring(RandomRange(60, 69), 2)
                     lCreditsAvail = RandomRange(1250, 1599)
                 Case "2.5star"
                     If rtn <= 15 Then
@@ -287,7 +286,6 @@ Partial Public Class CRookieGen
                     Else
                         .SetScoring(RandomRange(60, 70), 2)
                     End If
-                    .SetScoring(RandomRange(50, 59), 2)
                     lCreditsAvail = RandomRange(930, 1249)
                 Case "2star"
                     If rtn <= 57 Then
