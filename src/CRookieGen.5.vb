@@ -225,7 +225,7 @@ Partial Public Class CRookieGen
                 ' Runs after both branches and replaces their corner FG%. If total corner
                 ' attempts are 50 or fewer, the weight is total / 50. For example, 2 per game
                 ' over 10 games gives 0.4 real and 0.6 baseline. With no attempts, the
-                ' percentage is 0.
+                ' baseline percentage is used.
                 If playerCandidate(0)("CORFGA") > 0 Then
                     iPosition = playerCandidate(0)("Position")
                     dFocusMinutes = (playerCandidate(0)("CORFGA") * playerCandidate(0)("GP") / 50)
@@ -233,7 +233,7 @@ Partial Public Class CRookieGen
                     dVariance = (playerCandidate(0)("CORFGPct") * dFocusMinutes + GetBaseline(iPosition, "COR") * dCompMinutes)
                     .SetFG_COR(Int(dVariance), 2)
                 Else
-                    .SetFG_COR(0, 2)
+                    .SetFG_COR(Int(GetBaseline(playerCandidate(0)("Position"), "COR")), 2)
                 End If
             End If
 
@@ -247,7 +247,7 @@ Partial Public Class CRookieGen
                     dVariance = (playerCandidate(0)("ATBFGPct") * dFocusMinutes + GetBaseline(iPosition, "ATB") * dCompMinutes)
                     .SetFG_ATB(Int(dVariance), 2)
                 Else
-                    .SetFG_ATB(0, 2)
+                    .SetFG_ATB(Int(GetBaseline(playerCandidate(0)("Position"), "ATB")), 2)
                 End If
             End If
 
