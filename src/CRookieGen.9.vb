@@ -41,6 +41,10 @@ Partial Public Class CRookieGen
 
             ' Potentials are capped at 99 before current ratings and credits are derived from
             ' them.
+            If (.GetScoring(2) >= 100) Then
+                .SetScoring(99, 2)
+            End If
+
             If (.GetPassing(2) >= 100) Then
                 .SetPassing(99, 2)
             End If
