@@ -354,7 +354,7 @@ Partial Public Class CRosterSetup
                         Next
                     Case Is = 30
                         For i = 1 To 24
-                            If Not i = 6 And Not i = 12 And Not i = 18 And Not i = 24 And Not i = 5 And Not i = 6 And Not i = 11 And Not i = 19 And Not i = 20 And TeamList.Item(intTeam).GetSubMatrix(intSpot, i) = 0 Then
+                            If Not i = 6 And Not i = 12 And Not i = 18 And Not i = 24 And Not i = 4 And Not i = 5 And Not i = 11 And Not i = 19 And Not i = 20 And TeamList.Item(intTeam).GetSubMatrix(intSpot, i) = 0 Then
                                 TeamList.Item(intTeam).SetSubMatrix(intPlayer, intSpot, i)
                             End If
                         Next
