@@ -58,8 +58,10 @@ Partial Public Class CRosterSetup
                 ' For human teams, SubOut picks a fixed credit band. At 90 or more, credits are
                 ' only capped at 1000, never raised. Below 70 there is a floor of 3000 with no
                 ' cap. Example: SubOut 82 with 1200 credits becomes 1500.
-                If (.SubOut >= 90) And (lCredits > 1000) Then 'Part Time Crap
-                    lCredits = 1000
+                If (.SubOut >= 90) Then 'Part Time Crap
+                    If (lCredits > 1000) Then
+                        lCredits = 1000
+                    End If
                 ElseIf (.SubOut >= 85) Then
                     If (lCredits < 1000) Then
                         lCredits = 1000
@@ -343,6 +345,8 @@ Partial Public Class CRosterSetup
             intMinToPlay = 8
         ElseIf (intMinToPlay > 4) And (intMinToPlay < 8) Then
             intMinToPlay = 4
+        ElseIf (intMinToPlay < 0) Then
+            intMinToPlay = 0
         End If
 
         '- Return Minutes To Play
