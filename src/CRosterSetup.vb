@@ -204,9 +204,9 @@ Partial Public Class CRosterSetup
                     intBestPlayer = 0
                     For j = 6 To 12
 
-                        ' No slot in 6-12 holds a Position 5 player here. This filter has no
-                        ' DepthC exclusion, so both passes can pick the same player.
-                        If TeamList(intTeam).GetDepthChart(j) > 0 AndAlso (PlayerList(TeamList(intTeam).GetDepthChart(j)).Position = 4 Or PlayerList(TeamList(intTeam).GetDepthChart(j)).Height >= 81) Then
+                        ' No slot in 6-12 holds a Position 5 player here. Players already flagged
+                        ' DepthC are excluded, so the second pass picks the next best.
+                        If TeamList(intTeam).GetDepthChart(j) > 0 AndAlso ((PlayerList(TeamList(intTeam).GetDepthChart(j)).Position = 4 Or PlayerList(TeamList(intTeam).GetDepthChart(j)).Height >= 81) And Not PlayerList(TeamList(intTeam).GetDepthChart(j)).DepthC) Then
                             If PlayerList(TeamList(intTeam).GetDepthChart(j)).GetScoring(1) > intBestRating Then
                                 intBestRating = PlayerList(TeamList(intTeam).GetDepthChart(j)).GetScoring(1)
                                 intBestPlayer = PlayerList(TeamList(intTeam).GetDepthChart(j)).PlayerID
