@@ -25,7 +25,7 @@ Partial Public Class CSimEngine
             Else
                 RandomNumber = CInt(Int(RandomNumber * 1.05))
             End If
-            If Defender = 12 Or Defender = 13 Or Defender >= 15 Then
+            If mWorking.BallPosition = 12 Or mWorking.BallPosition = 13 Or mWorking.BallPosition >= 15 Then
                 RandomNumber = CInt(Int(RandomNumber * 1.1))
             End If
         Else
@@ -428,9 +428,9 @@ Partial Public Class CSimEngine
                     If mPossession.MadeRightPass Then
                         count = 0
                         If Value <> "Dribble/Dunk" Then
-                            mPossession.PlayerDecision = "Shot"
+                            Value = "Shot"
                         End If
-                        Value = mPossession.PlayerDecision
+                        mPossession.PlayerDecision = Value
                         mPossession.MadeRightPass = False
                     End If
                 End If

@@ -26,7 +26,7 @@ Partial Public Class gamescreen
             Else
                 RandomNumber = CInt(Int(RandomNumber * 1.05))
             End If
-            If Defender = 12 Or Defender = 13 Or Defender >= 15 Then
+            If mWorking.BallPosition = 12 Or mWorking.BallPosition = 13 Or mWorking.BallPosition >= 15 Then
                 RandomNumber = CInt(Int(RandomNumber * 1.1))
             End If
         Else
