@@ -100,7 +100,7 @@ Partial Public Class CSimEngine
                 mTeam(mWorking.Possession).FastBreakPoints += 3
             End If
             UpdateExtraTeamStats(3)
-        ElseIf (strPPR = "Miss" Or strPPR = "Block") And mWorking.BallPosition <= 5 And Not mWorking.FoulOnPlay And ThreeFactor > 0 Then
+        ElseIf (strPPR = "Miss" Or strPPR = "Block" Or strPPR = "Block2") And mWorking.BallPosition <= 5 And Not mWorking.FoulOnPlay And ThreeFactor > 0 Then
             mInGameStats(mWorking.Possession, mWorking.PlayerWithBall).FGA3 += 1
         End If
 

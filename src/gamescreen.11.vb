@@ -225,11 +225,10 @@ Partial Public Class gamescreen
                                           mInGame(mWorking.Possession, mWorking.PotentialAssistBy).PlayerID,
                                           "20assists")
             End If
-        ElseIf (sShotResult = "Miss" Or sShotResult = "Block") And mWorking.BallPosition <= 5 And
+        ElseIf (sShotResult = "Miss" Or sShotResult = "Block" Or sShotResult = "Block2") And mWorking.BallPosition <= 5 And
                 Not mWorking.FoulOnPlay And ThreeFactor > 0 Then
             ' Made threes add FGA3 above. A missed or blocked shot from positions 0 to 5 counts as
-            ' a three-point attempt only with no foul and a positive ThreeFactor. Block2 is not
-            ' counted here.
+            ' a three-point attempt only with no foul and a positive ThreeFactor.
             mInGameStats(mWorking.Possession, mWorking.PlayerWithBall).FGA3 += 1
         End If
 
