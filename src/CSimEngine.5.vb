@@ -243,7 +243,7 @@ Partial Public Class CSimEngine
                         If mWorking.OffenseLocation(iRebInt) = iTemp Then
                             If iRebInt = 16 And mWorking.BallPosition = 16 Then
                                 iAway(iTemp) = Int(mInGame(mWorking.Possession, iTemp).Rating_OReb * 1)
-                            ElseIf iRebInt = 12 Or iRebInt = 13 Or iRebInt >= 14 Then
+                            ElseIf iRebInt = 12 Or iRebInt = 13 Or iRebInt > 14 Then
                                 iAway(iTemp) = Int(mInGame(mWorking.Possession, iTemp).Rating_OReb / 2.3)
                             Else : iAway(iTemp) = 0
                             End If
@@ -290,7 +290,7 @@ Partial Public Class CSimEngine
                     For iRebInt = 1 To 16
                         If mWorking.OffenseLocation(iRebInt) = iTemp Then
                             If iRebInt > 5 Then
-                                iAway(iTemp) = Int(mInGame(mWorking.Possession, iTemp).Rating_OReb / 2.5)
+                                iAway(iTemp) = Int(mInGame(mWorking.Possession, iTemp).Rating_OReb / 2.3)
                             Else : iAway(iTemp) = 0
                             End If
                             iRebInt = 16
