@@ -552,7 +552,7 @@ Partial Public Class CSimEngine
                                             If OrigOffense(CntLoc) = x Then
                                                 If CntLoc = 6 Or CntLoc = 7 Or CntLoc = 14 Then
                                                     If ModGlobals.RandomRange(1, 100) <= 70 Then
-                                                        If OrigOffense(16) = 0 And mWorking.BallPosition <> 16 Then
+                                                        If OrigOffense(16) = 0 And mWorking.OffenseLocation(16) = 0 And mWorking.BallPosition <> 16 Then
                                                             mWorking.OffenseLocation(16) = x
 										 
                                                             For z = 1 To 16
@@ -561,7 +561,7 @@ Partial Public Class CSimEngine
                                                                 End If
                                                             Next z
                                                             CntLoc = 16
-                                                        ElseIf OrigOffense(15) = 0 And mWorking.BallPosition <> 15 Then
+                                                        ElseIf OrigOffense(15) = 0 And mWorking.OffenseLocation(15) = 0 And mWorking.BallPosition <> 15 Then
                                                             mWorking.OffenseLocation(15) = x
                                                             For z = 1 To 16
                                                                 If OrigOffense(z) = x Then
@@ -606,10 +606,10 @@ Partial Public Class CSimEngine
                                         If mWorking.OffenseLocation(1) = mWorking.PlayerWithBall Then
                                             If OrigOffense(10) = 0 And mWorking.OffenseLocation(10) = 0 Then
                                                 mWorking.OffenseLocation(10) = mWorking.PlayerWithBall
-                                                OrigOffense(1) = 0
+                                                mWorking.OffenseLocation(1) = 0
                                             ElseIf OrigOffense(11) = 0 And mWorking.OffenseLocation(11) = 0 Then
                                                 mWorking.OffenseLocation(11) = mWorking.PlayerWithBall
-                                                OrigOffense(1) = 0
+                                                mWorking.OffenseLocation(1) = 0
                                             Else
                                                 'ball handler stays center
                                             End If
@@ -619,10 +619,10 @@ Partial Public Class CSimEngine
                                         If mWorking.OffenseLocation(1) = mWorking.PlayerWithBall Then
                                             If OrigOffense(11) = 0 And mWorking.OffenseLocation(11) = 0 Then
                                                 mWorking.OffenseLocation(11) = mWorking.PlayerWithBall
-                                                OrigOffense(1) = 0
+                                                mWorking.OffenseLocation(1) = 0
                                             ElseIf OrigOffense(10) = 0 And mWorking.OffenseLocation(10) = 0 Then
                                                 mWorking.OffenseLocation(10) = mWorking.PlayerWithBall
-                                                OrigOffense(1) = 0
+                                                mWorking.OffenseLocation(1) = 0
                                             Else
                                                 'ball handler stays center
                                             End If

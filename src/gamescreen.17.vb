@@ -416,13 +416,13 @@ Partial Public Class gamescreen
                                                     ' target must be empty in the old layout and not the
                                                     ' ball's spot. If none qualifies, or the roll is
                                                     ' above 70, he stays where he was.
-                                                    If OffenseTemp(16) = 0 And mWorking.BallPosition <> 16 Then
+                                                    If OffenseTemp(16) = 0 And mWorking.OffenseLocation(16) = 0 And mWorking.BallPosition <> 16 Then
                                                         mWorking.OffenseLocation(16) = k1
                                                         For k3 = 1 To 16
                                                             If OffenseTemp(k3) = k1 Then OffenseTemp(k3) = 0
                                                         Next
                                                         k2 = 16
-                                                    ElseIf OffenseTemp(15) = 0 And mWorking.BallPosition <> 15 Then
+                                                    ElseIf OffenseTemp(15) = 0 And mWorking.OffenseLocation(15) = 0 And mWorking.BallPosition <> 15 Then
                                                         mWorking.OffenseLocation(15) = k1
                                                         For k3 = 1 To 16
                                                             If OffenseTemp(k3) = k1 Then OffenseTemp(k3) = 0
