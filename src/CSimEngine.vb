@@ -683,8 +683,8 @@ Partial Public Class CSimEngine
                     .Charges = 0
                     .Techs = 0
                     For i = 1 To 16
-                        .FGLocA(j) = 0
-                        .FGLocM(j) = 0
+                        .FGLocA(i) = 0
+                        .FGLocM(i) = 0
                     Next i
                 End With
             Next E

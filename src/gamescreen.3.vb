@@ -836,8 +836,8 @@ SkipRest1:
             .Techs = 0
             'this byte for GUI stuff
             For k = 1 To 16
-              .FGLocA(j) = 0 'locations of field goals attempted
-              .FGLocM(j) = 0 'locations of field goals made
+              .FGLocA(k) = 0 'locations of field goals attempted
+              .FGLocM(k) = 0 'locations of field goals made
             Next
           End With
 
@@ -1527,8 +1527,8 @@ SkipRest1:
             .Techs = 0
             'this byte for GUI stuff
             For k = 1 To 16
-              .FGLocA(j) = 0 'locations of field goals attempted
-              .FGLocM(j) = 0 'locations of field goals made
+              .FGLocA(k) = 0 'locations of field goals attempted
+              .FGLocM(k) = 0 'locations of field goals made
             Next k
           End With
         Next i
