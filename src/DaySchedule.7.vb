@@ -74,8 +74,8 @@ Partial Public Class dayschedule
         dSpread = dTeam1 - dTeam2
         adSpread = Abs(dSpread)
         ' Assigning a Double to a Long in VB rounds to the nearest whole number rather than
-        ' truncating, so dDecimal can come out negative.
-        lTemp = adSpread
+        ' truncating, so Int drops the fraction first and dDecimal stays at 0 or above.
+        lTemp = Int(adSpread)
         dDecimal = adSpread - lTemp
         If dDecimal > 0.5 Then
             GetSpread = lTemp + 1
