@@ -179,8 +179,8 @@ Partial Module ModGlobals
             ' This roll is used only by the half-chance lists.
             iRnd = RandomRange(1, 100)
 
-            ' The table is not symmetric. For example, 8 against 12 can clash, but 12 against 8
-            ' never does. Type 23, and any id outside 1-22, never clashes on either side.
+            ' The table is symmetric: 8 against 12 clashes as often as 12 against 8. Type 23, and
+            ' any id outside 1-22, never clashes on either side.
             If iDestinyMe = 1 Then
                 If iDestinyOpp = 6 Or iDestinyOpp = 13 Or iDestinyOpp = 14 Or iDestinyOpp = 5 Then
                     CheckDestinyProblem = True
@@ -250,6 +250,7 @@ Partial Module ModGlobals
                 If iDestinyOpp = 6 Or iDestinyOpp = 13 Or iDestinyOpp = 14 Or iDestinyOpp = 5 Then
                     CheckDestinyProblem = True
                 ElseIf iDestinyOpp = 7 Or iDestinyOpp = 8 Or iDestinyOpp = 15 Or iDestinyOpp = 19 Then
+                    If iRnd < 50 Then CheckDestinyProblem = True
                 End If
             ElseIf iDestinyMe = 13 Then
                 If iDestinyOpp = 4 Or iDestinyOpp = 11 Or iDestinyOpp = 2 Or iDestinyOpp = 9 Or iDestinyOpp = 3 Or iDestinyOpp = 12 Or iDestinyOpp = 1 Or iDestinyOpp = 10 Or iDestinyOpp = 17 Or iDestinyOpp = 18 Or iDestinyOpp = 20 Or iDestinyOpp = 21 Or iDestinyOpp = 22 Then
@@ -309,9 +310,9 @@ Partial Module ModGlobals
         End If
     End Function
     ''' <summary>
-    ''' Friendship is fixed, with no random roll. Like the clash table it is one-directional: 21 and
-    ''' 22 have no friends, yet 23 counts 21 as a friend. Every type from 1 to 20 counts 23 as a
-    ''' friend.
+    ''' Friendship is fixed, with no random roll. Unlike the clash table it is one-directional: 21
+    ''' and 22 have no friends, yet 23 counts 21 as a friend. Every type from 1 to 20 counts 23 as
+    ''' a friend.
     ''' </summary>
     Public Function CheckDestinyFriends(iDestinyMe As Integer, iDestinyOpp As Integer) As Boolean
         CheckDestinyFriends = False
