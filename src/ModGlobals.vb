@@ -78,10 +78,10 @@ Partial Module ModGlobals
                 intMonth = 6
             End If
 
-            ' June 20 to December 31 (days 1 to 195) and day 365 take SeasonID; January 1 to June
-            ' 18 take SeasonID + 1. Example with SeasonID 2022: day 200 is January 5, shown as
+            ' June 20 to December 31 (days 1 to 195) take SeasonID; January 1 to June 19 take
+            ' SeasonID + 1. Example with SeasonID 2022: day 200 is January 5, shown as
             ' "1/5/23".
-            If intDay <= 195 Or intDay = 365 Then
+            If intDay <= 195 Then
                 If bNextYear = False Then
                     ' The year goes into a String so Right can keep its last two digits, e.g. 2022
                     ' gives "22".
@@ -472,9 +472,9 @@ Partial Module ModGlobals
                     SkipStage = True
                 End If
             ElseIf League.GameDate >= 108 And League.GameDate <= 117 Then
-                ' Days 108 to 117 keep the stage for TeamID 32 to 64, whether or not the user is a
+                ' Days 108 to 117 keep the stage for TeamID 33 to 64, whether or not the user is a
                 ' GM.
-                If NonPlayerList.Item(UserLoaded).TeamID < 32 Or NonPlayerList.Item(UserLoaded).TeamID > 64 Then
+                If NonPlayerList.Item(UserLoaded).TeamID <= 32 Or NonPlayerList.Item(UserLoaded).TeamID > 64 Then
                     SkipStage = True
                 End If
             End If
