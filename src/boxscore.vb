@@ -232,7 +232,7 @@ Public Class boxscore
                 sText = sText & "</div>"
                 sText = sText & "</div>"
             Else
-                sGameLog = My.Application.Info.DirectoryPath & "\app\disk\saves\" & League.GetSaveName(0) & "\gamelogs\" & ConvertLogDate(gameLoc1) & "_" & TeamList.Item(.Visitor - 468).GetTeamAbbrev() & "_" & TeamList.Item(.Home - 468).GetTeamAbbrev() & ".html"
+                sGameLog = My.Application.Info.DirectoryPath & "\app\disk\saves\" & League.GetSaveName(0) & "\gamelogs\" & ConvertLogDate(gameLoc1) & "_" & SummerTeamList.Item(.Visitor - 468).GetTeamAbbrev() & "_" & SummerTeamList.Item(.Home - 468).GetTeamAbbrev() & ".html"
                 If fileExists(sGameLog) Then
                     aChartLoc = True
                 End If
