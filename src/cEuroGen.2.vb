@@ -393,7 +393,7 @@ Partial Public Class CEuroGen
                     .Inactive = False
                     .InjuryID = 0
                     .IsRFA = False
-                    .JerseyNum = 0
+                    .JerseyNum = objPlayer.JerseyNum
                     .LastTeamID = 0
                     .Loyalty = objPlayer.Loyalty
                     .MinimumAccepting = 0
@@ -426,7 +426,7 @@ Partial Public Class CEuroGen
                     Next Z
                     .SetDisplayHeight(objPlayer.GetDisplayHeight)
                     For Z = 1 To 2
-                        .SetExperience(0, Z)
+                        .SetExperience(objPlayer.GetExperience(Z), Z)
                     Next Z
                     .SetFirstName(objPlayer.GetFirstName)
                     .SetLastName(objPlayer.GetLastName)
