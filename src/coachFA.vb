@@ -79,6 +79,7 @@ Public Class coachFA
         intSelectedCoach = 0
         bNeed = False
         lAmount = 0
+        intYears = 0
         'if we have a position that needs hiring show those else nothing
 
 
