@@ -331,6 +331,7 @@ Partial Public Class collegedraft
                     ' literal.
                     dicResult = objDB.loadDataListSQL("SELECT * FROM Rookies WHERE PlayerName = '" & Replace(sPicked(i), "'", "''") & "'")
                     If dicResult.Count > 0 Then
+                        Parameters.Clear()
                         Parameters.Add(New Au.DataAccess.insertParameterSQLite() With {
                                         .name = "@Credits",
                                         .value = (10065 - i)
