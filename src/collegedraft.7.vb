@@ -366,8 +366,8 @@ Partial Public Class collegedraft
 
         ' The head coach's DevPlayer sets how much weight the personal value gets over the scout
         ' value. At 55 or less the split is 50/50, at 85 or more it is 30/70, and otherwise 40/60.
-        ' Without a team the split is always 40/60.
-        If iTeam > 0 Then
+        ' Without a team or a head coach the split is always 40/60.
+        If iTeam > 0 AndAlso TeamList(iTeam).GetCoachID(1) > 0 Then
             If NonPlayerList(TeamList(iTeam).GetCoachID(1)).GetDevPlayer(1) <= 55 Then
                 credits = Int(orig_scout * 0.5 + orig_personal * 0.5)
             ElseIf NonPlayerList(TeamList(iTeam).GetCoachID(1)).GetDevPlayer(1) >= 85 Then
