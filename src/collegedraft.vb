@@ -593,8 +593,8 @@ Partial Public Class collegedraft
         'Change button to pause
         Dim sHTML As String
         bDraftIsPaused = True
-        sHTML = "<i class='pause icon'></i>"
-        sHTML = sHTML & "Pause Draft"
+        sHTML = "<i class='play icon'></i>"
+        sHTML = sHTML & "Resume Draft"
         webui.html("#btn-playpause", sHTML & vbNullString, False)
         Return Nothing
     End Function
