@@ -483,7 +483,7 @@ Public Class commishoffice
                 For intIdx = 1 To 7
                     NonPlayerList.Item(intNonPlayerID).SetContractYear(NonPlayerList.Item(TeamList.Item(intTeamID).GMID).GetContractYear(intIdx), intIdx)
                 Next
-                NonPlayerList.Item(intNonPlayerID).ContractYears = NonPlayerList.Item(TeamList.Item(intTeamID).GetCoachID(1)).ContractYears
+                NonPlayerList.Item(intNonPlayerID).ContractYears = NonPlayerList.Item(TeamList.Item(intTeamID).GMID).ContractYears
 
                 NonPlayerList.Item(intNonPlayerID).TeamID = intTeamID
                 If TeamList.Item(intTeamID).GMID <> TeamList.Item(intTeamID).GetCoachID(1) Then
@@ -1101,13 +1101,13 @@ Public Class commishoffice
                             result.Add(New insertParameterSQLite With {.name = "@VisitorScore", .value = ScheduleList(intIdx).Item(intSched).VisitorScore})
                             result.Add(New insertParameterSQLite With {.name = "@Attendance", .value = ScheduleList(intIdx).Item(intSched).Attendance})
                             result.Add(New insertParameterSQLite With {.name = "@POTG", .value = PlayerList.Item(ScheduleList(intIdx).Item(intSched).POTG).GetFirstName & " " & PlayerList.Item(ScheduleList(intIdx).Item(intSched).POTG).GetLastName})
-                            result.Add(New insertParameterSQLite With {.name = "@VisitorHighPointsPlayer", .value = PlayerList.Item(ScheduleList(intIdx).Item(intSched).VisitorHighPoints).GetFirstName & " " & PlayerList.Item(ScheduleList(intIdx).Item(intSched).VisitorHighPoints).GetLastName})
+                            result.Add(New insertParameterSQLite With {.name = "@VisitorHighPointsPlayer", .value = PlayerList.Item(ScheduleList(intIdx).Item(intSched).VisitorHighPointsPlayer).GetFirstName & " " & PlayerList.Item(ScheduleList(intIdx).Item(intSched).VisitorHighPointsPlayer).GetLastName})
                             result.Add(New insertParameterSQLite With {.name = "@VisitorHighPoints", .value = ScheduleList(intIdx).Item(intSched).VisitorHighPoints})
                             result.Add(New insertParameterSQLite With {.name = "@VisitorHighReboundsPlayer", .value = PlayerList.Item(ScheduleList(intIdx).Item(intSched).VisitorHighReboundsPlayer).GetFirstName & " " & PlayerList.Item(ScheduleList(intIdx).Item(intSched).VisitorHighReboundsPlayer).GetLastName})
                             result.Add(New insertParameterSQLite With {.name = "@VisitorHighRebounds", .value = ScheduleList(intIdx).Item(intSched).VisitorHighRebounds})
                             result.Add(New insertParameterSQLite With {.name = "@VisitorHighAssistsPlayer", .value = PlayerList.Item(ScheduleList(intIdx).Item(intSched).VisitorHighAssistsPlayer).GetFirstName & " " & PlayerList.Item(ScheduleList(intIdx).Item(intSched).VisitorHighAssistsPlayer).GetLastName})
                             result.Add(New insertParameterSQLite With {.name = "@VisitorHighAssists", .value = ScheduleList(intIdx).Item(intSched).VisitorHighAssists})
-                            result.Add(New insertParameterSQLite With {.name = "@HomeHighPointsPlayer", .value = PlayerList.Item(ScheduleList(intIdx).Item(intSched).HomeHighPoints).GetFirstName & " " & PlayerList.Item(ScheduleList(intIdx).Item(intSched).HomeHighPoints).GetLastName})
+                            result.Add(New insertParameterSQLite With {.name = "@HomeHighPointsPlayer", .value = PlayerList.Item(ScheduleList(intIdx).Item(intSched).HomeHighPointsPlayer).GetFirstName & " " & PlayerList.Item(ScheduleList(intIdx).Item(intSched).HomeHighPointsPlayer).GetLastName})
                             result.Add(New insertParameterSQLite With {.name = "@HomeHighPoints", .value = ScheduleList(intIdx).Item(intSched).HomeHighPoints})
                             result.Add(New insertParameterSQLite With {.name = "@HomeHighReboundsPlayer", .value = PlayerList.Item(ScheduleList(intIdx).Item(intSched).HomeHighReboundsPlayer).GetFirstName & " " & PlayerList.Item(ScheduleList(intIdx).Item(intSched).HomeHighReboundsPlayer).GetLastName})
                             result.Add(New insertParameterSQLite With {.name = "@HomeHighRebounds", .value = ScheduleList(intIdx).Item(intSched).HomeHighRebounds})
