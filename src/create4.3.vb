@@ -257,6 +257,14 @@ Partial Public Class create4
                     If .GetBlock(2) > 100 Then .SetBlock(100, 2)
                     If .GetSteal(2) > 100 Then .SetSteal(100, 2)
                     If .GetDefender(2) > 100 Then .SetDefender(100, 2)
+                    If .GetDrawFoul(2) > 100 Then .SetDrawFoul(100, 2)
+                    If .GetDiscipline(2) > 100 Then .SetDiscipline(100, 2)
+                    If .GetFG_RA(2) > 100 Then .SetFG_RA(100, 2)
+                    If .GetFG_ITP(2) > 100 Then .SetFG_ITP(100, 2)
+                    If .GetFG_MID(2) > 100 Then .SetFG_MID(100, 2)
+                    If .GetFG_ATB(2) > 100 Then .SetFG_ATB(100, 2)
+                    If .GetFG_COR(2) > 100 Then .SetFG_COR(100, 2)
+                    If .GetFT(2) > 100 Then .SetFT(100, 2)
                 End If
             End With
         Next i
