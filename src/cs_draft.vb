@@ -108,7 +108,11 @@ Public Class cs_draft
         Next
 
         For i = 1 To 10
-            sText = PlayerList.Item(iRookies(i)).GetFirstName & " " & PlayerList.Item(iRookies(i)).GetLastName
+            If iRookies(i) > 0 Then
+                sText = PlayerList.Item(iRookies(i)).GetFirstName & " " & PlayerList.Item(iRookies(i)).GetLastName
+            Else
+                sText = ""
+            End If
             data.Add("rookietext" & i, sText)
         Next
 
@@ -141,6 +145,11 @@ Public Class cs_draft
 
         ' The spot should be 1 to 10 and refers to the list built by loadGetLogo on this instance.
         spot = ElectricUI.HelperLib.getValueFromJSDataObject(jsonObj, "spot", Nothing)
+        ' A spot that loadGetLogo left empty has no rookie to show.
+        If iRookies(spot) = 0 Then
+            data.Add("rookieimage", "")
+            Return data
+        End If
         rookie = PlayerList.Item(iRookies(spot))
 
         'Get college logo
