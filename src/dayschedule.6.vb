@@ -162,9 +162,10 @@ Partial Public Class dayschedule
 
 
         Next
-        ' Finalist 1 or 2 is champion only with a second-round score strictly above both others;
-        ' every other outcome picks finalist 3.
-        If PlayerList(PlayerIDList(1)).ThreeScore2 > PlayerList(PlayerIDList(2)).ThreeScore2 And PlayerList(PlayerIDList(1)).ThreeScore2 > PlayerList(PlayerIDList(3)).ThreeScore2 Then
+        ' Finalist 1 is champion with a second-round score at least finalist 2's and strictly above
+        ' finalist 3's; finalist 2 only with a score strictly above both others; every other
+        ' outcome picks finalist 3.
+        If PlayerList(PlayerIDList(1)).ThreeScore2 >= PlayerList(PlayerIDList(2)).ThreeScore2 And PlayerList(PlayerIDList(1)).ThreeScore2 > PlayerList(PlayerIDList(3)).ThreeScore2 Then
             z = 1
         ElseIf PlayerList(PlayerIDList(2)).ThreeScore2 > PlayerList(PlayerIDList(1)).ThreeScore2 And PlayerList(PlayerIDList(2)).ThreeScore2 > PlayerList(PlayerIDList(3)).ThreeScore2 Then
             z = 2
