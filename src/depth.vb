@@ -881,10 +881,14 @@ Public Class depth
     End Function
 
     Public Function loadClearMatrix(webui As WebUI, jsonObj As Object)
-        ' Clears all 26 slots of all five positions in TeamList, whichever view is shown.
+        ' Clears all 26 slots of all five positions in the list of the view that is shown.
         For b = 1 To 5
             For a = 1 To 26
-                TeamList.Item(League.TeamLoaded).SetSubMatrix(0, b, a)
+                If bSummer = True Then
+                    SummerTeamList.Item(League.TeamLoaded).SetSubMatrix(0, b, a)
+                Else
+                    TeamList.Item(League.TeamLoaded).SetSubMatrix(0, b, a)
+                End If
             Next a
         Next b
 
@@ -1265,7 +1269,7 @@ Public Class depth
                             Next b
                         ElseIf intMinutes = 30 Then
                             For b = 1 To 24
-                                If b <> 6 And b <> 12 And b <> 18 And b <> 24 And b <> 5 And b <> 6 And b <> 11 And b <> 19 And b <> 20 And .GetSubMatrix(a, b) = 0 Then
+                                If b <> 6 And b <> 12 And b <> 18 And b <> 24 And b <> 4 And b <> 5 And b <> 11 And b <> 19 And b <> 20 And .GetSubMatrix(a, b) = 0 Then
                                     .SetSubMatrix(intPlayer, a, b)
                                 End If
                             Next b
