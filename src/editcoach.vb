@@ -215,7 +215,7 @@ Public Class editcoach
                     Else
                         sClothes = "disk://graphics/nonplayers/clothes/1000.png"
                     End If
-                    result.Add("cstyle", 1)
+                    result.Add("cstyle", If(cnonplayer.Gender = 0, 1, 1000))
                 End If
             Else
                 sClothes = ""
