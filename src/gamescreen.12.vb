@@ -266,7 +266,7 @@ Partial Public Class gamescreen
                         If mWorking.OffenseLocation(i) = b Then
                             If i = 16 And mWorking.BallPosition = 16 Then
                                 dRebWeight(b) = Int(mInGame(mWorking.Possession, b).Rating_OReb * 1)
-                            ElseIf i = 12 Or i = 13 Or i >= 14 Then
+                            ElseIf i = 12 Or i = 13 Or i > 14 Then
                                 dRebWeight(b) = Int(mInGame(mWorking.Possession, b).Rating_OReb / 2.3)
                             Else
                                 dRebWeight(b) = 0
