@@ -1612,6 +1612,7 @@ Partial Public Class CSimEngine
                 End If
             Next intCount
         Else
+            intBack = 0
             For intCount = 1 To 5
                 If mInGame(mWorking.Defenders, intCount).DefendedBy = mWorking.PlayerWithBall Then
                     intBack = intCount
@@ -1707,7 +1708,7 @@ Partial Public Class CSimEngine
             Exit Sub
         Else
             intRoll = RandomRange(1, 100)
-            If intRoll <= mInGame(mWorking.Possession, mWorking.PlayerWithBall).Rating_DrawFoul And mStats(mWorking.Defenders, intBack).Fouls < 5 Then
+            If intRoll <= mInGame(mWorking.Possession, mWorking.PlayerWithBall).Rating_DrawFoul And mInGameStats(mWorking.Defenders, intBack).Fouls < 5 Then
                 mWorking.FoulOnPlay = True
                 Call ResetShotClock(True)
                 mWorking.IsDeadball = True

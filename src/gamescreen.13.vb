@@ -103,6 +103,7 @@ Partial Public Class gamescreen
         ' Possession passes to intTechPossession whether the shot fell or not, and
         ' intTechPossession is cleared to 0 after use. Team 0 is home and 1 is away, as the score
         ' updates show, and Defenders is set to the other index.
+        Dim intShootTeam As Integer = mWorking.Possession
         mWorking.Possession = intTechPossession
         If mWorking.Possession = 0 Then
             mWorking.Defenders = 1
@@ -121,10 +122,12 @@ Partial Public Class gamescreen
         Dim intShotSide As Integer
         ' n2 keeps the possession set above. Possession is overwritten while the shot animates and
         ' is restored from n2 afterwards.
+        ' intShotSide stays 0, and the shot moves below pick the basket for that value from the
+        ' shooting team, intShootTeam.
         n2 = mWorking.Possession
         mWorking.Possession = intShotSide
         If intHold > 0 Then
-            If n2 = 0 Then
+            If intShootTeam = 0 Then
                 'home team is shooting
                 If FastForward = False Then
                     sMoveType = "ShotMake2"
@@ -142,7 +145,7 @@ Partial Public Class gamescreen
             PlayGameSound("make")
         Else
 
-            If n2 = 0 Then
+            If intShootTeam = 0 Then
                 'home team is shooting
                 If FastForward = False Then
                     sMoveType = "ShotMiss"
@@ -190,6 +193,7 @@ Partial Public Class gamescreen
                 End If
             Next intCount
         Else
+            intBack = 0
             For intCount = 1 To 5
                 If mInGame(mWorking.Defenders, intCount).DefendedBy = mWorking.PlayerWithBall Then
                     intBack = intCount
@@ -312,9 +316,9 @@ Partial Public Class gamescreen
             End If
             Call MessagePumpSet(100)
             intRoll = RandomRange(1, 100)
-            ' The defender can be called for the foul only while his mStats count is below 5.
+            ' The defender can be called for the foul only while his mInGameStats count is below 5.
             ' Otherwise the shot goes to the make/rim/block roll.
-            If intRoll <= mInGame(mWorking.Possession, mWorking.PlayerWithBall).Rating_DrawFoul And mStats(mWorking.Defenders, intBack).Fouls < 5 Then
+            If intRoll <= mInGame(mWorking.Possession, mWorking.PlayerWithBall).Rating_DrawFoul And mInGameStats(mWorking.Defenders, intBack).Fouls < 5 Then
                 mWorking.FoulOnPlay = True
                 Call ResetShotClock(True)
                 mWorking.IsDeadball = True
