@@ -679,9 +679,9 @@ Partial Public Class CSimEngine
                                             ElseIf LastTestNum = 16 Then
                                                 'PostPlayer... could move depending on other formation (currently none do)
                                                 UseAlt = ModGlobals.RandomRange(1, 100)
-                                                If UseAlt <= 50 And mWorking.OffenseLocation(12) = 0 Then
+                                                If UseAlt <= 50 And mWorking.OffenseLocation(12) = 0 And OrigOffense(12) = 0 Then
                                                     mWorking.OffenseLocation(12) = x
-                                                ElseIf UseAlt > 50 And mWorking.OffenseLocation(13) = 0 Then
+                                                ElseIf UseAlt > 50 And mWorking.OffenseLocation(13) = 0 And OrigOffense(13) = 0 Then
                                                     mWorking.OffenseLocation(13) = x
                                                 Else
                                                     mWorking.OffenseLocation(LastTestNum) = x

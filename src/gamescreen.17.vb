@@ -465,9 +465,11 @@ Partial Public Class gamescreen
                                             If OffenseTemp(10) = 0 And mWorking.OffenseLocation(10) = 0 Then
                                                 mWorking.OffenseLocation(10) = mWorking.PlayerWithBall
                                                 OffenseTemp(1) = 0
+                                                mWorking.OffenseLocation(1) = 0
                                             ElseIf OffenseTemp(11) = 0 And mWorking.OffenseLocation(11) = 0 Then
                                                 mWorking.OffenseLocation(11) = mWorking.PlayerWithBall
                                                 OffenseTemp(1) = 0
+                                                mWorking.OffenseLocation(1) = 0
                                             End If
                                         End If
                                     Else
@@ -475,9 +477,11 @@ Partial Public Class gamescreen
                                             If OffenseTemp(11) = 0 And mWorking.OffenseLocation(11) = 0 Then
                                                 mWorking.OffenseLocation(11) = mWorking.PlayerWithBall
                                                 OffenseTemp(1) = 0
+                                                mWorking.OffenseLocation(1) = 0
                                             ElseIf OffenseTemp(10) = 0 And mWorking.OffenseLocation(10) = 0 Then
                                                 mWorking.OffenseLocation(10) = mWorking.PlayerWithBall
                                                 OffenseTemp(1) = 0
+                                                mWorking.OffenseLocation(1) = 0
                                             End If
                                         End If
                                     End If
@@ -521,9 +525,9 @@ Partial Public Class gamescreen
                                             End If
                                         ElseIf k1 = 16 Then
                                             Num1 = RandomRange(1, 100)
-                                            If Num1 <= 50 And mWorking.OffenseLocation(12) = 0 Then
+                                            If Num1 <= 50 And mWorking.OffenseLocation(12) = 0 And OffenseTemp(12) = 0 Then
                                                 mWorking.OffenseLocation(12) = j
-                                            ElseIf Num1 > 50 And mWorking.OffenseLocation(13) = 0 Then
+                                            ElseIf Num1 > 50 And mWorking.OffenseLocation(13) = 0 And OffenseTemp(13) = 0 Then
                                                 mWorking.OffenseLocation(13) = j
                                             Else
                                                 mWorking.OffenseLocation(k1) = j
