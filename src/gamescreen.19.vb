@@ -468,7 +468,7 @@ Partial Public Class gamescreen
             'Display players between the 3pt arc and mid court line
             PlayersSideCourt(1) = mWorking.PlayerWithBall
             ' PlayersSideCourt lists the attackers in the order they take the side-court spots.
-            ' The ball handler comes first, then 3 or 1, then 2 or 1, then 4 and 5. Handler 1
+            ' The ball handler comes first, then 3 or 1, then 2 or 1, then 4 or 1 and 5 or 1. Handler 1
             ' gives 1,3,2,4,5, handler 2 gives 2,3,1,4,5 and handler 3 gives 3,1,2,4,5.
             If PlayersSideCourt(1) = 3 Then
                 PlayersSideCourt(2) = 1
@@ -480,8 +480,16 @@ Partial Public Class gamescreen
             Else
                 PlayersSideCourt(3) = 2
             End If
-            PlayersSideCourt(4) = 4
-            PlayersSideCourt(5) = 5
+            If PlayersSideCourt(1) = 4 Then
+                PlayersSideCourt(4) = 1
+            Else
+                PlayersSideCourt(4) = 4
+            End If
+            If PlayersSideCourt(1) = 5 Then
+                PlayersSideCourt(5) = 1
+            Else
+                PlayersSideCourt(5) = 5
+            End If
 
             If mWorking.Quarter >= 3 Then
                 ' The list position, not the player number, picks the spot, so whoever holds the
@@ -622,7 +630,7 @@ Partial Public Class gamescreen
                 LocationAway_L(2) = 817 : LocationAway_T(2) = 402
                 LocationAway_L(3) = 816 : LocationAway_T(3) = 203
                 LocationAway_L(4) = 886 : LocationAway_T(4) = 203
-                LocationAway_L(5) = 886 : LocationAway_T(5) = 402
+                LocationAway_L(5) = 885 : LocationAway_T(5) = 402
 
                 'The Ball
                 LocationBall_L = 730 : LocationBall_T = 310
