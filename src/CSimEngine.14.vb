@@ -904,7 +904,7 @@ Partial Public Class CSimEngine
             End If
         End If
 
-        If mWorking.Minutes = 0 And mWorking.Seconds <= 24 And mWorking.ShotClock <= mWorking.Seconds Then
+        If mWorking.Minutes = 0 And mWorking.Seconds <= 24 And mWorking.ShotClock >= mWorking.Seconds Then
             If mTeam(mWorking.Possession).LastShot = 1 Then
                 If mWorking.Seconds > 5 Then
                     iFG = Int(iFG * 0.1)

@@ -207,8 +207,9 @@ Partial Public Class gamescreen
 
                 ' TargetID 0 means no defender is assigned, and the mismatch check is skipped.
                 ' Outside, a defender more than 5 inches taller or at least 30 pounds heavier can
-                ' turn the shot into a drive. Inside, a matching edge for the shooter can turn it
-                ' into a dunk. In both cases the chance is 1.5 times the preference.
+                ' turn the shot into a drive. Inside, a shooter more than 5 inches taller or at least
+                ' 40 pounds heavier can turn it into a dunk, as in CSimEngine. In both cases the
+                ' chance is 1.5 times the preference.
                 If (sDecision = "Shot" Or sDecision = "Dribble/Shot") And TargetID > 0 Then
                     If mWorking.BallPosition <= 11 Or mWorking.BallPosition = 14 Then
                         If mInGame(mWorking.Defenders, TargetID).Height - mInGame(mWorking.Possession, mWorking.PlayerWithBall).Height > 5 Or mInGame(mWorking.Defenders, TargetID).Weight - mInGame(mWorking.Possession, mWorking.PlayerWithBall).Weight >= 30 Then
@@ -332,8 +333,8 @@ Partial Public Class gamescreen
                         ' A correct pass turns any decision except a dunk into a shot, and the
                         ' flag is consumed.
                         mPossession.PlayerDecision = "Shot"
+                        sDecision = mPossession.PlayerDecision
                     End If
-                    sDecision = mPossession.PlayerDecision
                     mPossession.MadeRightPass = False
                 End If
             End If
@@ -568,9 +569,9 @@ Partial Public Class gamescreen
             End If
         End If
 
-        ' The shot clock is at or under the game clock here, so this is the final possession.
+        ' The shot clock is at or over the game clock here, so this is the final possession.
         ' Last-shot teams hold the ball until 5 seconds remain.
-        If mWorking.Minutes = 0 And mWorking.Seconds <= 24 And mWorking.ShotClock <= mWorking.Seconds Then
+        If mWorking.Minutes = 0 And mWorking.Seconds <= 24 And mWorking.ShotClock >= mWorking.Seconds Then
             If mTeam(mWorking.Possession).LastShot = 1 Then
                 If mWorking.Seconds > 5 Then
                     iFG = Int(iFG * 0.1)
