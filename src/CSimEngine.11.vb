@@ -376,7 +376,7 @@ Partial Public Class CSimEngine
                         intBonus = mInGame(mWorking.Possession, mWorking.PlayerWithBall).Rating_FGJ
                     End If
                 Else
-                    intBonus = Int((mInGame(mWorking.Possession, mWorking.PlayerWithBall).Rating_FGJ * 0.3) + (mInGame(mWorking.Possession, mWorking.PlayerWithBall).Rating_FGJ * 0.7))
+                    intBonus = Int((mInGame(mWorking.Possession, mWorking.PlayerWithBall).Rating_FGJ * 0.3) + (mInGame(mWorking.Possession, mWorking.PlayerWithBall).Rating_FGI * 0.7))
                 End If
             ElseIf mWorking.BallPosition = 16 Then
                 intBonus = mInGame(mWorking.Possession, mWorking.PlayerWithBall).Rating_FGD

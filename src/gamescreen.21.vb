@@ -340,7 +340,7 @@ Partial Public Class gamescreen
                         tmpRating = mInGame(mWorking.Possession, mWorking.PlayerWithBall).Rating_FGJ
                     End If
                 Else
-                    tmpRating = Int(mInGame(mWorking.Possession, mWorking.PlayerWithBall).Rating_FGJ * 0.3 + mInGame(mWorking.Possession, mWorking.PlayerWithBall).Rating_FGJ * 0.7)
+                    tmpRating = Int(mInGame(mWorking.Possession, mWorking.PlayerWithBall).Rating_FGJ * 0.3 + mInGame(mWorking.Possession, mWorking.PlayerWithBall).Rating_FGI * 0.7)
                 End If
 
 
