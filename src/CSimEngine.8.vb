@@ -590,8 +590,9 @@ Partial Public Class CSimEngine
                         ScheduleList(League.GameDate).Item(idx).VisitorQ4 = mWorking.VisitorScore(16)
                         ' Overtime is read only when slot 17 is non-zero. The value used is the
                         ' slot just before the first zero among 17 to 20. If all four are
-                        ' non-zero, VisitorQOT is not assigned here.
+                        ' non-zero, the slot 20 total is kept.
                         If (mWorking.VisitorScore(17) <> 0) Then
+                            ScheduleList(League.GameDate).Item(idx).VisitorQOT = mWorking.VisitorScore(20)
                             For tmpinterp = 17 To 20
                                 If (mWorking.VisitorScore(tmpinterp) = 0) Then
                                     ScheduleList(League.GameDate).Item(idx).VisitorQOT = mWorking.VisitorScore(tmpinterp - 1)
@@ -604,6 +605,7 @@ Partial Public Class CSimEngine
                         ScheduleList(League.GameDate).Item(idx).HomeQ3 = mWorking.HomeScore(12)
                         ScheduleList(League.GameDate).Item(idx).HomeQ4 = mWorking.HomeScore(16)
                         If (mWorking.HomeScore(17) <> 0) Then
+                            ScheduleList(League.GameDate).Item(idx).HomeQOT = mWorking.HomeScore(20)
                             For tmpinterp = 17 To 20
                                 If (mWorking.VisitorScore(tmpinterp) = 0) Then
                                     ScheduleList(League.GameDate).Item(idx).HomeQOT = mWorking.HomeScore(tmpinterp - 1)

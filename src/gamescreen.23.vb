@@ -383,9 +383,10 @@ LeWinCalced:
                     ScheduleList.Item((League.GameDate)).Item(w).VisitorQ4 = mWorking.VisitorScore(16)
 
                     If mWorking.VisitorScore(17) <> 0 Then
+                        ScheduleList.Item((League.GameDate)).Item(w).VisitorQOT = mWorking.VisitorScore(20)
                         ' The overtime total is the entry just before the first zero from 17 on.
                         ' With two OTs, 17 and 18 are filled and 19 is 0, so index 18 is stored.
-                        ' If 17 to 20 are all non-zero, the loop assigns nothing.
+                        ' If 17 to 20 are all non-zero, the slot 20 total set above is kept.
                         For e = 17 To 20
                             If mWorking.VisitorScore(e) = 0 Then
                                 ScheduleList.Item((League.GameDate)).Item(w).VisitorQOT = mWorking.VisitorScore(e - 1)
@@ -407,6 +408,7 @@ LeWinCalced:
                     ScheduleList.Item((League.GameDate)).Item(w).HomeQ4 = mWorking.HomeScore(16)
 
                     If mWorking.HomeScore(17) <> 0 Then
+                        ScheduleList.Item((League.GameDate)).Item(w).HomeQOT = mWorking.HomeScore(20)
                         For e = 17 To 20
                             If mWorking.VisitorScore(e) = 0 Then
                                 ScheduleList.Item((League.GameDate)).Item(w).HomeQOT = mWorking.HomeScore(e - 1)
@@ -1225,12 +1227,12 @@ LeWinCalced:
                         End If
                     Else
                         ' For IDs above 64, round 2 decides the title and three wins clinch it.
-                        ' The coach title goes to slot 2.
+                        ' The coach title goes to slot 3.
                         If tempvar11 = 2 Then
                             If TeamList.Item(tempvar12).PlayoffWins = 3 Then
                                 'is champion
                                 TeamList.Item(tempvar12).TeamChampionships = TeamList.Item(tempvar12).TeamChampionships + 1
-                                NonPlayerList.Item(TeamList.Item(tempvar12).GetCoachID(1)).SetTitles(NonPlayerList.Item(TeamList.Item(tempvar12).GetCoachID(1)).GetTitles(2) + 1, 2)
+                                NonPlayerList.Item(TeamList.Item(tempvar12).GetCoachID(1)).SetTitles(NonPlayerList.Item(TeamList.Item(tempvar12).GetCoachID(1)).GetTitles(3) + 1, 3)
 
                                 'and champion's players too
                                 'OOPS, no fans for CIBA yet
@@ -1244,7 +1246,7 @@ LeWinCalced:
 
                             ElseIf TeamList.Item(otherTeam).PlayoffWins = 3 Then
                                 TeamList.Item(otherTeam).TeamChampionships = TeamList.Item(otherTeam).TeamChampionships + 1
-                                NonPlayerList.Item(TeamList.Item(otherTeam).GetCoachID(1)).SetTitles(NonPlayerList.Item(TeamList.Item(otherTeam).GetCoachID(1)).GetTitles(2) + 1, 2)
+                                NonPlayerList.Item(TeamList.Item(otherTeam).GetCoachID(1)).SetTitles(NonPlayerList.Item(TeamList.Item(otherTeam).GetCoachID(1)).GetTitles(3) + 1, 3)
                                 For i = 1 To TeamList.Item(otherTeam).NumPlayers
                                     PlayerList.Item(TeamList.Item(otherTeam).GetCurrentPlayers(i)).TitlesWon = PlayerList.Item(TeamList.Item(otherTeam).GetCurrentPlayers(i)).TitlesWon + 1
                                 Next i
