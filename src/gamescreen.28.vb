@@ -312,7 +312,7 @@ Partial Public Class gamescreen
             ' The court cards are redrawn before the client rebuilds its matchup view, so both
             ' reflect the new lineup.
             g_webUI.executeJavaScript("vbUpdateMatchups()")
-            mResult.Add("makesub", True)
+            mResult.Add("makesub", mOKtoSub)
         Else
             mResult.Add("makesub", False)
         End If
@@ -361,6 +361,7 @@ Partial Public Class gamescreen
         Dim mConnect As New SQLiteCommand With {
         .Connection = New SQLiteConnection(mConString)
     }
+        Try
         mConnect.Connection.Open()
         ' No WHERE clause, so every row in Settings takes the value. The five updates run one by
         ' one without a transaction, so an exception part-way leaves the earlier ones written.
@@ -384,8 +385,10 @@ Partial Public Class gamescreen
         mConnect.Parameters.Clear()
         mConnect.Parameters.AddWithValue("@value", GameSounds)
         mConnect.ExecuteNonQuery()
+        Finally
         mConnect.Connection.Close()
         mConnect.Dispose()
+        End Try
 
         ' Loop sounds are stopped only after the settings are saved. A database exception above
         ' skips both this and the page change.
