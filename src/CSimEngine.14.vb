@@ -1335,8 +1335,8 @@ Partial Public Class CSimEngine
         Dim clc(500) As String
         Dim cla(500) As String
         Dim cl As Integer
-        Dim cln As Integer
-        Dim clna As Integer
+        Dim cln As Integer = 501
+        Dim clna As Integer = 501
         Dim tmp(1, 9) As Integer
         If mWorking.LastTime < mWorking.QSeconds Then mWorking.LastTime = mWorking.QSeconds
 

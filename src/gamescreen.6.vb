@@ -15,8 +15,8 @@ Partial Public Class gamescreen
         Dim clc(500) As String
         Dim cla(500) As String
         Dim cl As Integer
-        Dim cln As Integer
-        Dim clna As Integer
+        Dim cln As Integer = 501
+        Dim clna As Integer = 501
         ' Row is the team. Columns 1-9 hold team totals in the order ORB, TO, FGA, FGM, FTA, FTM,
         ' 3PA, 3PM, DRB; column 0 is unused.
         Dim tmp(1, 9) As Integer
