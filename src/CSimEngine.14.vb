@@ -190,6 +190,7 @@ Partial Public Class CSimEngine
                     intLineup(ShootingTeam, x) = mInGame(ShootingTeam, ShootingPlayer).PlayerID
                     ShootingPlayer = x
                     mWorking.PlayerWithBall = ShootingPlayer
+                    x = 5
                 End If
             Next
             If bChange = False Then

@@ -183,6 +183,7 @@ Partial Public Class gamescreen
                     intLineup(ShootingTeam, x) = mInGame(ShootingTeam, ShootingPlayer).PlayerID
                     ShootingPlayer = x
                     mWorking.PlayerWithBall = ShootingPlayer
+                    x = 5
                 End If
             Next
             If bChange = False Then
@@ -702,9 +703,10 @@ Partial Public Class gamescreen
         'WRITE OUT THE INTERIM DEFENDERS AS ANOTHER MILE MARKER
         For x = 1 To 5
             ' Stores the result on the guarded team-1 players: each gets the slot number of the
-            ' team-0 defender now assigned to him. Only DefendedByOrig is set here, while the
-            ' mirrored block below sets both fields.
+            ' team-0 defender now assigned to him. Both fields are set here, as in the mirrored
+            ' block below.
             mInGame(1, lDefenderPos(x)).DefendedByOrig = x
+            mInGame(1, lDefenderPos(x)).DefendedBy = x
         Next
 
 
