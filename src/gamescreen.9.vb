@@ -303,6 +303,7 @@ Partial Public Class gamescreen
                     sMoveType = "Pass"
                     MoveLoop()
                 End If
+                Exit Sub
             ElseIf mPossession.PassedOffDouble = True Then 'the player will like this pass
                 For i = 1 To 16 'get us into the right spot now
                     If mWorking.PlayerWithBall = mWorking.OffenseLocation(i) Then mWorking.BallPosition = i
