@@ -665,7 +665,7 @@ Partial Public Class lottery
                 For i = 1 To 234
                     intLottoBall(i) = sDraftOrder(1)
                 Next i
-                sTeamLabel(1) = UCase(TeamList.Item(sDraftOrder(1)).GetTeamName) & "&nbsp" & "(" & Format(0.233, "0.0%") & ")"
+                sTeamLabel(1) = UCase(TeamList.Item(sDraftOrder(1)).GetTeamName) & "&nbsp" & "(" & Format(0.234, "0.0%") & ")"
                 For i = 235 To 421
                     intLottoBall(i) = sDraftOrder(2)
                 Next i
@@ -840,7 +840,7 @@ Partial Public Class lottery
                 For i = 975 To 1000
                     intLottoBall(i) = sDraftOrder(8)
                 Next i
-                sTeamLabel(8) = UCase(TeamList.Item(sDraftOrder(8)).GetTeamName) & "&nbsp" & "(" & Format(0.027, "0.0%") & ")"
+                sTeamLabel(8) = UCase(TeamList.Item(sDraftOrder(8)).GetTeamName) & "&nbsp" & "(" & Format(0.026, "0.0%") & ")"
                 intCurrentPick = 8
             ElseIf League.NumTeams = 10 Then
                 ' Unlike type 1, type 2 gives the 10-team league its own counts rather than
