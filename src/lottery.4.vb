@@ -529,7 +529,7 @@ Partial Public Class lottery
         ' 1 To 16 are searched, so a team ranked below 16 gets no label.
         For i = 1 To 16
             If intPickPosition(intCurrentPick) = CShort(sDraftOrder(i)) Then
-                sHTML = sHTML & "<div class='ui label' style='width:225px; color:#333333; background-color:#999999'>"
+                sHTML = "<div class='ui label' style='width:225px; color:#333333; background-color:#999999'>"
                 sHTML = sHTML & "<img src='disk://graphics/logos/" & TeamList.Item(sDraftOrder(i)).GetLogoPath & "'>"
                 ' When sUpdatedOrder names a different team for this rank, that team's
                 ' abbreviation is appended after "To".
