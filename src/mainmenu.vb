@@ -513,8 +513,9 @@ Public Class mainmenu
                                         FileCopy(ofd.FileName, My.Application.Info.DirectoryPath & "/app/disk/saves/" & openFile & ".pbb")
 
                                         ' Backups follow the layout backups\<name>.pbb plus
-                                        ' backups\<name>\career.pbb. The folder saves\<name> must
-                                        ' already exist, since FileCopy creates no folders.
+                                        ' backups\<name>\career.pbb. The folder saves\<name> is
+                                        ' created first, since FileCopy creates no folders.
+                                        Directory.CreateDirectory(My.Application.Info.DirectoryPath & "/app/disk/saves/" & openFile)
                                         FileCopy(My.Application.Info.DirectoryPath & "/app/disk/saves/backups/" & openFile & "/career.pbb", My.Application.Info.DirectoryPath & "/app/disk/saves/" & openFile + "/career.pbb")
 
                                         ' Every .pbb in the backup folder is copied, career.pbb
