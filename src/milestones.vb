@@ -70,6 +70,7 @@ Public Class milestones
         Dim sb As New Text.StringBuilder
 
         Const sStatTitle As String = "POINTS"
+        Dim bAnyShown As Boolean = False
         Dim j As Integer
         Dim bNotFirst As Boolean
         Dim p As clsPlayer
@@ -130,12 +131,16 @@ Public Class milestones
                             sb.Append("<tr style='background-color:#666666;'><td style='font-size:12px'><b>" & Format(i, "0,000") & " Points</b></td><td></td><td></td></tr>")
                         End If
                         bNotFirst = True
+                        bAnyShown = True
                         p = PlayerList.Item(iPID(j))
                         sb.Append("<tr><td style='font-size:11px'><a playerID = " & p.PlayerID & " class='player-link'>" & p.GetFirstName & " " & p.GetLastName & "</a></td><td style='font-size:11px'>" & Format(p.CareerPoints, "0,000") & " points</td><td style='font-size:11px'>" & i - p.CareerPoints & " to go</td></tr>")
                         p = Nothing
                     End If
                 Next j
             Next i
+            If Not bAnyShown Then
+                sb.Append("<tr style='background-color:#666666;'><td style='font-size:12px'><i>NONE IN RANGE</i></td><td></td><td></td></tr>")
+            End If
         End If
 
         sb.Append("</tbody>")
@@ -150,6 +155,7 @@ Public Class milestones
         Dim sb As New Text.StringBuilder
 
         Const sStatTitle As String = "ASSISTS"
+        Dim bAnyShown As Boolean = False
         Dim j As Integer
         Dim bNotFirst As Boolean
         Dim p As clsPlayer
@@ -198,12 +204,16 @@ Public Class milestones
                             sb.Append("<tr style='background-color:#666666;'><td style='font-size:12px'><b>" & Format(i, "0,000") & " Assists</b></td><td></td><td></td></tr>")
                         End If
                         bNotFirst = True
+                        bAnyShown = True
                         p = PlayerList.Item(iPID(j))
                         sb.Append("<tr><td style='font-size:11px'><a playerID = " & p.PlayerID & " class='player-link'>" & p.GetFirstName & " " & p.GetLastName & "</a></td><td style='font-size:11px'>" & Format(p.CareerAssists, "0,000") & " assists</td><td style='font-size:11px'>" & i - p.CareerAssists & " to go</td></tr>")
                         p = Nothing
                     End If
                 Next j
             Next i
+            If Not bAnyShown Then
+                sb.Append("<tr style='background-color:#666666;'><td style='font-size:12px'><i>NONE IN RANGE</i></td><td></td><td></td></tr>")
+            End If
         End If
 
         sb.Append("</tbody>")
@@ -218,6 +228,7 @@ Public Class milestones
         Dim sb As New Text.StringBuilder
 
         Const sStatTitle As String = "REBOUNDS"
+        Dim bAnyShown As Boolean = False
         Dim j As Integer
         Dim bNotFirst As Boolean
         Dim p As clsPlayer
@@ -266,12 +277,16 @@ Public Class milestones
                             sb.Append("<tr style='background-color:#666666;'><td style='font-size:12px'><b>" & Format(i, "0,000") & " Rebounds</b></td><td></td><td></td></tr>")
                         End If
                         bNotFirst = True
+                        bAnyShown = True
                         p = PlayerList.Item(iPID(j))
                         sb.Append("<tr><td style='font-size:11px'><a playerID = " & p.PlayerID & " class='player-link'>" & p.GetFirstName & " " & p.GetLastName & "</a></td><td style='font-size:11px'>" & Format(p.CareerRebounds, "0,000") & " rebounds</td><td style='font-size:11px'>" & i - p.CareerRebounds & " to go</td></tr>")
                         p = Nothing
                     End If
                 Next j
             Next i
+            If Not bAnyShown Then
+                sb.Append("<tr style='background-color:#666666;'><td style='font-size:12px'><i>NONE IN RANGE</i></td><td></td><td></td></tr>")
+            End If
         End If
         sb.Append("</tbody>")
         Return sb.ToString
@@ -286,6 +301,7 @@ Public Class milestones
         Dim sb As New Text.StringBuilder
 
         Const sStatTitle As String = "STEALS"
+        Dim bAnyShown As Boolean = False
         Dim j As Integer
         Dim bNotFirst As Boolean
         Dim p As clsPlayer
@@ -343,6 +359,7 @@ Public Class milestones
 
                         End If
                         bNotFirst = True
+                        bAnyShown = True
                         p = PlayerList.Item(iPID(j))
                         ' The same padding rule applies to the player's own total.
                         If p.CareerSteals >= 1000 Then
@@ -354,6 +371,9 @@ Public Class milestones
                     End If
                 Next j
             Next i
+            If Not bAnyShown Then
+                sb.Append("<tr style='background-color:#666666;'><td style='font-size:12px'><i>NONE IN RANGE</i></td><td></td><td></td></tr>")
+            End If
         End If
         sb.Append("</tbody>")
         Return sb.ToString
@@ -367,6 +387,7 @@ Public Class milestones
         Dim sb As New Text.StringBuilder
 
         Const sStatTitle As String = "BLOCKS"
+        Dim bAnyShown As Boolean = False
         Dim j As Integer
         Dim bNotFirst As Boolean
         Dim p As clsPlayer
@@ -424,6 +445,7 @@ Public Class milestones
 
                         End If
                         bNotFirst = True
+                        bAnyShown = True
                         p = PlayerList.Item(iPID(j))
                         If p.CareerBlocks >= 1000 Then
                             sb.Append("<tr><td style='font-size:11px'><a playerID = " & p.PlayerID & " class='player-link'>" & p.GetFirstName & " " & p.GetLastName & "</a></td><td style='font-size:11px'>" & Format(p.CareerBlocks, "0,000") & " blocks</td><td style='font-size:11px'>" & i - p.CareerBlocks & " to go</td></tr>")
@@ -434,6 +456,9 @@ Public Class milestones
                     End If
                 Next j
             Next i
+            If Not bAnyShown Then
+                sb.Append("<tr style='background-color:#666666;'><td style='font-size:12px'><i>NONE IN RANGE</i></td><td></td><td></td></tr>")
+            End If
         End If
         sb.Append("</tbody>")
         Return sb.ToString
