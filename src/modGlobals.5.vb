@@ -548,7 +548,7 @@ Partial Module ModGlobals
         End If
 
         ' This runs after every branch and before the final conversion, so boosted values still
-        ' get scaled and clamped below, but only for players flagged in bPrimary2. Teams 65 to 136
+        ' get scaled and clamped below; boosted players are flagged in bPrimary2. Teams 65 to 136
         ' get the ten core ratings from slots 1 and 2 times 1.25, e.g. 60 becomes 75. This
         ' replaces whatever the branch above wrote. Shooting, free throw and foul-drawing ratings
         ' are not boosted.
@@ -557,6 +557,13 @@ Partial Module ModGlobals
             For i = 1 To lCount
                 If PlayerList.Item(i).TeamID > (2 * 32) And PlayerList.Item(i).TeamID <= 136 Then
                     With PlayerList.Item(i)
+                        If Not bPrimary2(i) Then
+                            .SetDrawFoul(.GetDrawFoul(1), 3)
+                            .SetFT(.GetFT(1), 3)
+                            .SetDrawFoul(.GetDrawFoul(2), 4)
+                            .SetFT(.GetFT(2), 4)
+                        End If
+                        bPrimary2(i) = True
                         .SetScoring(.GetScoring(1) * 1.25, 3)
                         .SetPassing(.GetPassing(1) * 1.25, 3)
                         .SetHandling(.GetHandling(1) * 1.25, 3)
@@ -719,8 +726,8 @@ Partial Module ModGlobals
                         End If
                         If p.GetBballIQ(g) > 100 Then
                             p.SetBballIQ(100, g)
-                        ElseIf p.GetBballIQ(g) < 1 Then
-                            p.SetBballIQ(1, g)
+                        ElseIf p.GetBballIQ(g) < 10 Then
+                            p.SetBballIQ(10, g)
                         End If
                     Next g
 
