@@ -129,10 +129,8 @@ Module modNewsGen
                         bIsStat = False
                         If .Credits >= 1600 And .clsGameStatsList.Item(GameID).Minutes > 0 Then
                             bIsStat = True
-                        ' Visitors need only 10 points here, against 15 for the home side. A
-                        ' visiting player with 12 points and nothing else gets a story, while a
-                        ' home player with the same line does not.
-                        ElseIf .clsGameStatsList.Item(GameID).Points >= 10 Or .clsGameStatsList.Item(GameID).Assists >= 10 Or (.clsGameStatsList.Item(GameID).ORebs + .clsGameStatsList.Item(GameID).DRebs) >= 10 Or .clsGameStatsList.Item(GameID).Blocks >= 3 Or .clsGameStatsList.Item(GameID).Steals >= 3 Then
+                        ' Visitors need the same 15 points as the home side.
+                        ElseIf .clsGameStatsList.Item(GameID).Points >= 15 Or .clsGameStatsList.Item(GameID).Assists >= 10 Or (.clsGameStatsList.Item(GameID).ORebs + .clsGameStatsList.Item(GameID).DRebs) >= 10 Or .clsGameStatsList.Item(GameID).Blocks >= 3 Or .clsGameStatsList.Item(GameID).Steals >= 3 Then
                             bIsStat = True
                         End If
 
