@@ -120,7 +120,7 @@ Partial Module modProcesses
                         If .TC_WeightTrain >= 20 Then
                             .Weight = .Weight - RandomRange(3, 7)
                         ElseIf .TC_WeightTrain = 15 Then
-                            .Weight = .Weight + RandomRange(3, 5)
+                            .Weight = .Weight - RandomRange(3, 5)
                         ElseIf .TC_WeightTrain = 10 Then
                             .Weight = .Weight
                         ElseIf .TC_WeightTrain = 5 Then
