@@ -183,6 +183,7 @@ Partial Module modProcesses
                     ' Whoever was picked, a coach included, becomes a GM. Setting the team's GMID
                     ' makes later passes skip this team.
                     NonPlayerList.Item(highnpid).IsGM = True
+                    NonPlayerList.Item(highnpid).TeamID = tmpSortTeams(counter)
                     TeamList.Item(tmpSortTeams(counter)).GMID = highnpid
                     sTransaction = "The " & TeamList.Item(tmpSortTeams(counter)).GetCityName & " " & TeamList.Item(tmpSortTeams(counter)).GetTeamName & " have named <a nonplayerID=" & highnpid & " class='nonplayer-link'>" & NonPlayerList.Item(highnpid).GetFirstName & " " & NonPlayerList.Item(highnpid).GetLastName & "</a> as their general manager."
                     tmpTrans = New clsTransaction
@@ -356,6 +357,7 @@ Partial Module modProcesses
                         End If
                     End If
                     NonPlayerList.Item(highnpid).IsGM = True
+                    NonPlayerList.Item(highnpid).TeamID = tmpSortTeams(counter)
                     TeamList.Item(tmpSortTeams(counter)).GMID = highnpid
                     sTransaction = "The " & TeamList.Item(tmpSortTeams(counter)).GetCityName & " " & TeamList.Item(tmpSortTeams(counter)).GetTeamName & " have named <a nonplayerID=" & highnpid & " class='nonplayer-link'>" & NonPlayerList.Item(highnpid).GetFirstName & " " & NonPlayerList.Item(highnpid).GetLastName & "</a> as their general manager."
                     tmpTrans = New clsTransaction
@@ -527,6 +529,7 @@ Partial Module modProcesses
                             End If
                         End If
                         NonPlayerList.Item(highnpid).IsGM = True
+                        NonPlayerList.Item(highnpid).TeamID = tmpSortTeams(counter)
                         TeamList.Item(tmpSortTeams(counter)).GMID = highnpid
                         sTransaction = "The " & TeamList.Item(tmpSortTeams(counter)).GetCityName & " " & TeamList.Item(tmpSortTeams(counter)).GetTeamName & " have named <a nonplayerID=" & highnpid & " class='nonplayer-link'>" & NonPlayerList.Item(highnpid).GetFirstName & " " & NonPlayerList.Item(highnpid).GetLastName & "</a> as their general manager."
                         tmpTrans = New clsTransaction
