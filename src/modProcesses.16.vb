@@ -147,8 +147,8 @@ Partial Module modProcesses
                         Dev = Dev - 5
                     End If
 
-                    ' Int(Rnd() * 11) is 0 to 10, so Dev here is an integer from -5 to 5.
-                    Dev = CInt(Int(Rnd() * 11) - 5)
+                    ' Int(Rnd() * 11) is 0 to 10, so this adds an integer from -5 to 5 to Dev.
+                    Dev = Dev + CInt(Int(Rnd() * 11) - 5)
 
 
                 End If
