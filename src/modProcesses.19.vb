@@ -318,7 +318,7 @@ Partial Module modProcesses
         Else : f = 2
         End If
         ' Group 1 is teams 1 to NumTeams and group 2 is teams 33 to 64. Groups 3 and up are blocks
-        ' of 8: i = 3 gives 81 to 88, and i = 11 gives 145 to 152.
+        ' of 8: i = 3 gives 65 to 72, and i = 11 gives 129 to 136.
         For i = 1 To f
             If i = 1 Then
                 firstTeam = 1
@@ -327,7 +327,7 @@ Partial Module modProcesses
                 firstTeam = 33
                 lastTeam = 64
             Else
-                firstTeam = ((i - 1) * 8) + 65
+                firstTeam = ((i - 3) * 8) + 65
                 lastTeam = firstTeam + 7
             End If
             'Now, determine who Player of the Week for ea

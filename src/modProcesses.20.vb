@@ -109,9 +109,9 @@ Partial Module modProcesses
                 loopstart = 33
                 loopend = 64
             Else
-                ' Ranges from group 3 on are eight-team blocks. For example, a=3 gives teams 81 to
-                ' 88 and a=11 gives 145 to 152.
-                loopstart = (a - 1) * 8 + 65
+                ' Ranges from group 3 on are eight-team blocks. For example, a=3 gives teams 65 to
+                ' 72 and a=11 gives 129 to 136.
+                loopstart = (a - 3) * 8 + 65
                 loopend = loopstart + 7
             End If
             'Find Player of the month
