@@ -109,6 +109,8 @@ Partial Module modProcesses
                             SummerTeamList(i).NumPlayers = SummerTeamList(i).NumPlayers + 1
                             SummerTeamList(i).SetCurrentPlayers(BestID(3), SummerTeamList(i).NumPlayers)
                             PlayerList(BestID(3)).OwnedBy = i
+                        Else
+                            SigCount = 0
                         End If
 
                     End If
@@ -118,7 +120,7 @@ Partial Module modProcesses
             If bFinal = False Then
                 DoneIt = True
             Else
-                ' In the final pass, loop again while the last scan still found eligible players.
+                ' In the final pass, loop again while the last scan still signed a player.
                 ' If no team is under 12, SigCount stays 0 and the loop ends.
                 If SigCount > 0 Then
                     DoneIt = False
