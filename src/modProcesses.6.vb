@@ -17,7 +17,7 @@ Partial Module modProcesses
         Dim i As Integer
         Dim j As Integer
         Dim o As Boolean
-        ' Holds the FAList positions signed today in slots 1 to 100. Slot 0 is unused.
+        ' Holds the FAList positions signed today from slot 1 upward. Slot 0 is unused.
         Dim SignedList(100) As Integer
         Dim LastFAIndex As Integer
         Dim lFACount4 As Integer
@@ -62,6 +62,7 @@ Partial Module modProcesses
         sFAAlert = vbNullString
 
         lastNumb = 0 'Delete the players who sign
+        ReDim SignedList(Math.Max(100, FAList.Count()))
         For b = 1 To 100 'Reset the array to 0
             SignedList(b) = 0
         Next b
