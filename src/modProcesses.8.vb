@@ -177,6 +177,8 @@ Partial Module modProcesses
                 ' IgnoreForeign set, iTotalTeams equals NumTeams, so this jump never fires.
                 If j = League.NumTeams + 1 Then j = 65
 
+                bITSN(j) = False
+                iTeamsWin(j) = 0
                 For l = 1 To 7
                     iScoreList(l) = 0
                 Next l
@@ -246,8 +248,8 @@ Partial Module modProcesses
 
                     ' A slot counts if it is empty or its holder has fewer credits than this free
                     ' agent. The starter slot at the player's position is worth 15, slot 6 is
-                    ' worth 10 and slot 8 is worth 5. bITSN marks only the starter case and stays
-                    ' set across free agents.
+                    ' worth 10 and slot 8 is worth 5. bITSN marks only the starter case and is
+                    ' cleared for each free agent.
                     If TeamList.Item(j).GetDepthChart(PlayerList.Item(FAList.Item(i).PlayerID).Position) = 0 Then
                         iScore += CInt(Int(15 * (PlayerList.Item(FAList.Item(i).PlayerID).PlayingTime / 100)))
                         bITSN(j) = True
@@ -303,8 +305,8 @@ Partial Module modProcesses
                         If TeamList.Item(j).GetCurrentPlayers(k) > 0 Then
                             If CheckDestinyFriends(PlayerList.Item(FAList.Item(i).PlayerID).Destiny, PlayerList.Item(TeamList.Item(j).GetCurrentPlayers(k)).Destiny) Then
                                 iScore += 2
-                                ' iTeamsWin is never reset in this method, so it totals friend
-                                ' matches across every free agent scored so far in this call.
+                                ' iTeamsWin is cleared for each free agent, so it counts friend
+                                ' matches for the current free agent only.
                                 iTeamsWin(j) += 1
                             End If
                         End If
@@ -408,7 +410,7 @@ Partial Module modProcesses
                     If iScore < 1 And League.GameDate > 33 Then iScore = 1
                 End If
 
-                FAList.Item(i).SetWillPlayFor(iScore, j) 'Normally just use this to set score
+                If FAList.Item(i).GetWillPlayFor(j) > -100 Then FAList.Item(i).SetWillPlayFor(iScore, j) 'Normally just use this to set score
             Next j
 
             iBestScore = 0
