@@ -254,7 +254,7 @@ Partial Module modProcesses
                                         If TeamList.Item(fTeamLoop).TeamID <> TeamList.Item(iCounter).TeamID Then
                                             If TeamList.Item(fTeamLoop).GetCoachOffering(iCoach) = NonPlayerList.Item(fCheck).NonPlayerID Then
                                                 ' See if player is taking 2nd offer for leverage
-                                                If TeamList.Item(iCounter).GetCoachOfferSalary(iCoach) + (((TeamList.Item(iCounter).WinPct * 500000 / 1000) * TeamList.Item(iCounter).GetCoachOfferYears(iCoach))) <= TeamList.Item(fTeamLoop).GetCoachOfferSalary(iCoach) + (((TeamList.Item(fTeamLoop).WinPct * 500000 / 1000) * TeamList.Item(fTeamLoop).GetCoachOfferYears(iCoach))) Then
+                                                If Math.Min(iNewSpend, iAmount) + (((TeamList.Item(iCounter).WinPct * 500000 / 1000) * iYears)) <= TeamList.Item(fTeamLoop).GetCoachOfferSalary(iCoach) + (((TeamList.Item(fTeamLoop).WinPct * 500000 / 1000) * TeamList.Item(fTeamLoop).GetCoachOfferYears(iCoach))) Then
                                                     bOffer = False
                                                 End If
                                             End If
