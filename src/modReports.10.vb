@@ -257,7 +257,7 @@ Partial Module modReports
                 ' Estimated possessions over the season: team and opponent each get FGA + 0.4*FTA
                 ' - 1.07*(ORB share)*(missed FG) + TOV, and the two are averaged. It stays 0 when
                 ' the team has no games, and it is the denominator for STL% below.
-                MIN_OppFGA_OppTO_LastST_ASTTOLast_Value = 0.5 * (.OpponentFGA + 0.4 * .OpponentFTA - 1.07 * (.OpponentOffRebounds / (.OpponentOffRebounds + .TeamDefRebounds)) * (.OpponentFGA - .OpponentFGM) + .OpponentTurnovers + (.TeamFGA + 0.4 * .TeamFTA - 1.07 * (.TeamOffRebounds / (.TeamOffRebounds + .TeamDefRebounds)) * (.TeamFGA - .TeamFGM) + .TeamTurnovers))
+                MIN_OppFGA_OppTO_LastST_ASTTOLast_Value = 0.5 * (.OpponentFGA + 0.4 * .OpponentFTA - 1.07 * (.OpponentOffRebounds / (.OpponentOffRebounds + .TeamDefRebounds)) * (.OpponentFGA - .OpponentFGM) + .OpponentTurnovers + (.TeamFGA + 0.4 * .TeamFTA - 1.07 * (.TeamOffRebounds / (.TeamOffRebounds + .OpponentDefRebounds)) * (.TeamFGA - .TeamFGM) + .TeamTurnovers))
             End If
         End With
         For i = 1 To tmpNumPlayers
@@ -291,7 +291,11 @@ Partial Module modReports
                         ' throw attempt. For example, 5 FGM, 2 3PM and 10 FGA give EFG .600. For
                         ' TS, 20 points, 10 FGA and 5 FTA give 20/(2*12.2) = .820.
                         If .FGA > 0 Or .FTA > 0 Then
-                            EFG_Pct = Format((.FGM + (0.5 * .FG3PM)) / .FGA, ".000")
+                            If .FGA > 0 Then
+                                EFG_Pct = Format((.FGM + (0.5 * .FG3PM)) / .FGA, ".000")
+                            Else
+                                EFG_Pct = ".000"
+                            End If
                             TS_Pct = Format(.Points / (2 * (.FGA + (.FTA * 0.44))), ".000")
                         Else
                             EFG_Pct = ".000"
