@@ -83,6 +83,7 @@ Partial Module modReports
 			' Nothing that runs in between may rely on the current season.
 			League.SeasonID = League.SeasonID - 1
 			For t = 365 To 364 Step -1
+				tt = 0
 				For g = TransactionList.Count To 1 Step -1
 					If TransactionList(g).GameDate = t And TransactionList(g).TeamID >= 1 And TransactionList(g).TeamID <= 64 Then
 						tt = tt + 1
