@@ -305,6 +305,7 @@ Partial Module modReports
         ' Count downward to place the leader in slot 1.
         i = SortedPlayers.Count
         For j = 1 To 10
+            If i < 1 Then Exit For
             sPlayerList(j) = CStr(SortedPlayers.Item(i))
             i = i - 1
         Next j
