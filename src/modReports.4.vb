@@ -425,16 +425,15 @@ Partial Module modReports
                 Contract(1) = "Very Low"
             End If
 
-            ' Only the "Very High" band reads Motivation (95 or more). The lower bands are decided
-            ' by Greed at 90/80/70. For example, Motivation 50 with Greed 85 shows "Average", and
-            ' Motivation 99 shows "Very High" whatever the Greed.
+            ' Motivation uses its own bands: 95 or more is "Very High", then 90/80/70. For
+            ' example, Motivation 85 shows "Average", and Motivation 99 shows "Very High".
             If PlayerList(x).Motivation >= 95 Then
                 Contract(2) = "Very High"
-            ElseIf PlayerList(x).Greed >= 90 Then
+            ElseIf PlayerList(x).Motivation >= 90 Then
                 Contract(2) = "High"
-            ElseIf PlayerList(x).Greed >= 80 Then
+            ElseIf PlayerList(x).Motivation >= 80 Then
                 Contract(2) = "Average"
-            ElseIf PlayerList(x).Greed >= 70 Then
+            ElseIf PlayerList(x).Motivation >= 70 Then
                 Contract(2) = "Low"
             Else
                 Contract(2) = "Very Low"
@@ -1209,13 +1208,11 @@ Partial Module modReports
                     Else
                         Name = Name & "<tr><td>" & League.SeasonID & "</td><td>" & League.GetSaveName(3) & " Season</td><td>" & .G & "</td><td>" & .GS & "</td><td>" & Format(.MPG, "0.0") & "</td><td>" & Format(.PPG, "0.0") & "</td><td>" & Format(.APG, "0.0") & "</td><td>" & Format(.RPG, "0.0") & "</td><td>" & Format(.dRPG, "0.0") & "</td><td>" & Format(.ORPG, "0.0") & "</td><td>" & Format(.SPG, "0.0") & "</td><td>" & Format(.BPG, "0.0") & "</td><td>" & Format(.TOPG, "0.0") & "</td><td>" & .Points & "</td><td>" & .FGM & "</td><td>" & .FGA & "</td><td>" & Format(.FGPct, ".000") & "</td><td>" & .FTM & "</td><td>" & .FTA & "</td><td>" & Format(.FTPct, ".000") & "</td><td>" & .FG3PM & "</td><td>" & .FG3PA & "</td><td>" & Format(.FG3PPct, ".000") & "</td><td>" & .Assists & "</td><td>" & .DRebs & "</td><td>" & .ORebs & "</td><td>" & .Steals & "</td><td>" & .Blocks & "</td><td>" & .Turnovers & "</td><td>" & .DQ & "</td><td>" & sPER & "</td><td>" & sTS & "</td><td>" & sEFF & "</td></tr>"
                     End If
-                    ' VB's And binds tighter than Or, so this reads TeamID >= 49 Or (TeamID <= 32
-                    ' And Not Inactive). PRO totals get teams 49 and up plus active players on
-                    ' teams 1–32. DL totals get teams 33–48 and inactive players on 1–32. A player
-                    ' on team 50 is therefore labelled with GetSaveName(2) above but summed into
-                    ' the PRO playoff total. Add parentheses only if that split is meant to
-                    ' change.
-                    If PlayerList(x).TeamID >= 49 Or PlayerList(x).TeamID <= 32 And Not PlayerList(x).Inactive Then
+                    ' VB's And binds tighter than Or, so this reads TeamID > 64 Or (TeamID <= 32
+                    ' And Not Inactive). PRO totals get teams above 64 plus active players on
+                    ' teams 1–32. DL totals get teams 33–64 and inactive players on 1–32, matching
+                    ' the GetSaveName(2) label above.
+                    If PlayerList(x).TeamID > 64 Or PlayerList(x).TeamID <= 32 And Not PlayerList(x).Inactive Then
                         HighOne(2) = HighOne(2) + .G
                         HighOne(3) = HighOne(3) + .GS
                         HighOne(4) = HighOne(4) + .Minutes
