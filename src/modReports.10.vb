@@ -77,7 +77,7 @@ Partial Module modReports
         Next i
         For i = 1 To TeamList.Item(iTeam).NumPlayers
             CheckString(i) = TeamList.Item(iTeam).GetCurrentPlayers(i)
-            SortMe(i) = PlayerList.Item(CheckString(i)).Position
+            If CheckString(i) > 0 Then SortMe(i) = PlayerList.Item(CheckString(i)).Position
         Next i
         For i = 1 To 2
             If TeamList.Item(iTeam).GetTwoWayPlayers(i) > 0 Then

@@ -51,7 +51,7 @@ Partial Module modReports
 
         For z = 1 To TeamList.Item(iTeam).NumPlayers
             iPlayers(z) = TeamList.Item(iTeam).GetCurrentPlayers(z)
-            iSortPos(z) = PlayerList.Item(iPlayers(z)).Position
+            If iPlayers(z) > 0 Then iSortPos(z) = PlayerList.Item(iPlayers(z)).Position
         Next z
 
         For z = 1 To 2
@@ -406,7 +406,7 @@ Partial Module modReports
 
         For z = 1 To TeamList.Item(iTeam).NumPlayers
             iPlayers(z) = TeamList.Item(iTeam).GetCurrentPlayers(z)
-            iSortPos(z) = PlayerList.Item(iPlayers(z)).Position
+            If iPlayers(z) > 0 Then iSortPos(z) = PlayerList.Item(iPlayers(z)).Position
         Next z
 
         For z = 1 To 2

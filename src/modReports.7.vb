@@ -23,6 +23,7 @@ Partial Module modReports
         sbRows.Append("<thead><tr><th>POS</th><th>PLAYER</th><th>INJURY</th><th>DURATION</th></tr></thead>")
         sbRows.Append("<tbody>")
         For i = 1 To TeamList.Item(iTeam).NumPlayers
+            If TeamList.Item(iTeam).GetCurrentPlayers(i) > 0 Then
             With PlayerList.Item(TeamList.Item(iTeam).GetCurrentPlayers(i))
                 If .InjuryID > 0 Then
                     Dim sPlayerName As String
@@ -46,6 +47,7 @@ Partial Module modReports
 
                 End If
             End With
+            End If
         Next i
         sbRows.Append("</tbody>")
         PrintLine(4, sbRows.ToString)

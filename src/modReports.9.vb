@@ -51,7 +51,7 @@ Partial Module modReports
         ' add the players to the array
         For i = 1 To TeamList.Item(iTeam).NumPlayers
             iPlayerArray(i) = TeamList.Item(iTeam).GetCurrentPlayers(i)
-            iPositionArray(i) = PlayerList.Item(iPlayerArray(i)).Position
+            If iPlayerArray(i) > 0 Then iPositionArray(i) = PlayerList.Item(iPlayerArray(i)).Position
         Next i
 
         ' add the two-way players after the roster
