@@ -26,6 +26,7 @@ Partial Module modReports
         Dim strReboundHigh As String
         Dim strLogoPath As String
         strLogoPath = "images/"
+        If iTeam > 64 Then iDivision = GetEuroDivision(iTeam)
 
         ' Schedule days are read by index from 107 through 365 inclusive, in ascending order, so
         ' ScheduleList must hold entries at every one of these indices.
