@@ -140,6 +140,7 @@ Partial Module modReports
                         sb.Append("<tr><td>" & .JerseyNum & "</td><td>" & ConvertPosition(.Position) & "</td><td><a href=" & .GetUniqueID & ".html>" & sPlayerName & "</a></td><td>" & DisplayFGRating(.PlayerID, "I") & "</td><td>" & DisplayFGRating(.PlayerID, "O") & "</td><td>" & .GetFT(3) & "</td><td>" & .GetScoring(3) & "</td><td>" & .GetPassing(3) & "</td><td>" & .GetHandling(3) & "</td><td>" & .GetOReb(3) & "</td><td>" & .GetDReb(3) & "</td><td>" & .GetDefender(3) & "</td><td>" & .GetBlock(3) & "</td><td>" & .GetSteal(3) & "</td><td>" & .GetDrawFoul(3) & "</td><td>" & .GetDiscipline(3) & "</td><td>" & .GetBballIQ(3) & "</td><td>" & adjEndur & "</td><td>" & sStars & "</td><td>" & sPotentialStars & "</td></tr>")
 
                     Else
+                        adjEndur = 0
                         sb.Append("<tr><td>" & .JerseyNum & "</td><td>" & ConvertPosition(.Position) & "</td><td><a href=" & .GetUniqueID & ".html>" & sPlayerName & "</a></td><td>0</td><td>0</td><td>0</td><td>0</td><td>0</td><td>0</td><td>0</td><td>0</td><td>0</td><td>0</td><td>0</td><td>0</td><td>0</td><td>0</td><td>" & adjEndur & "</td><td>" & "</td><td>" & "</td></tr>")
                     End If
 
