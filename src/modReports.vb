@@ -129,6 +129,7 @@ Partial Module modReports
         ' The file is opened before the game is found. That is why the bBS2 branch below must
         ' close and delete it.
         FileOpen(5, My.Application.Info.DirectoryPath & "\app\disk\saves\" & League.GetSaveName(0) & sPath & "Game" & GameID & ".html", OpenMode.Output)
+        Try
         ' The loop does not stop at a match, so the last entry whose GameNo equals GameID decides
         ' gm, the scores and the teams.
         For i = 1 To ScheduleList(GameDate).Count
@@ -136,7 +137,7 @@ Partial Module modReports
                 ' With bBS2 set, box scores are kept only for games that involve at least one
                 ' human-owned team. The page just opened is discarded.
                 If bBS2 = True Then
-                    If TeamList.Item(ScheduleList(GameDate).Item(i).Home).HumanOwned = False And TeamList.Item(ScheduleList(GameDate).Item(i).Visitor).HumanOwned = False Then
+                    If If(ScheduleList(GameDate).Item(i).Home < 500, TeamList.Item(ScheduleList(GameDate).Item(i).Home).HumanOwned = False And TeamList.Item(ScheduleList(GameDate).Item(i).Visitor).HumanOwned = False, SummerTeamList.Item(ScheduleList(GameDate).Item(i).Home - 468).HumanOwned = False And SummerTeamList.Item(ScheduleList(GameDate).Item(i).Visitor - 468).HumanOwned = False) Then
                         ' Closes file 5 before Kill, because Windows will not delete a file that
                         ' is still open.
                         FileClose(5)
@@ -342,5 +343,10 @@ Partial Module modReports
         ' File number 5 is fixed, so it must be closed before another box score or other report
         ' reuses that number.
         FileClose(5)
+        Catch
+            FileClose(5)
+            Kill(My.Application.Info.DirectoryPath & "\app\disk\saves\" & League.GetSaveName(0) & sPath & "Game" & GameID & ".html")
+            Throw
+        End Try
     End Sub
 End Module
