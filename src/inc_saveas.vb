@@ -119,14 +119,17 @@ Public Class inc_saveas
         Dim c As New SQLite.SQLiteCommand
         c.Connection = New SQLite.SQLiteConnection(DB_CS)
 
-        c.Connection.Open()
+        Try
+            c.Connection.Open()
 
-        ' There is no WHERE clause, so every row of Settings gets the new path.
-        c.CommandText = "UPDATE Settings SET LastSave = @LastSave"
-        c.Parameters.AddWithValue("@LastSave", My.Application.Info.DirectoryPath & "\app\disk\saves\" & ModGlobals.League.GetSaveName(0) & ".pbb")
-        c.ExecuteNonQuery()
-        c.Connection.Close()
-        c.Dispose()
+            ' There is no WHERE clause, so every row of Settings gets the new path.
+            c.CommandText = "UPDATE Settings SET LastSave = @LastSave"
+            c.Parameters.AddWithValue("@LastSave", My.Application.Info.DirectoryPath & "\app\disk\saves\" & ModGlobals.League.GetSaveName(0) & ".pbb")
+            c.ExecuteNonQuery()
+        Finally
+            c.Connection.Close()
+            c.Dispose()
+        End Try
 
         Return Nothing
     End Function

@@ -194,14 +194,17 @@ Public Class mainmenu
                                     Dim dbConD As String = "Data Source=" & My.Application.Info.DirectoryPath & "/app/data/gamesettings.db"
                                     Dim cmdD As New SQLiteCommand
                                     cmdD.Connection = New SQLiteConnection(dbConD)
-                                    cmdD.Connection.Open()
-                                    ' There is no WHERE clause, so every row gets the path. If
-                                    ' Settings is empty, nothing is stored.
-                                    cmdD.CommandText = "UPDATE Settings SET LastSave = @LastSave"
-                                    cmdD.Parameters.AddWithValue("@LastSave", openFile)
-                                    cmdD.ExecuteNonQuery()
-                                    cmdD.Connection.Close()
-                                    cmdD.Dispose()
+                                    Try
+                                        cmdD.Connection.Open()
+                                        ' There is no WHERE clause, so every row gets the path. If
+                                        ' Settings is empty, nothing is stored.
+                                        cmdD.CommandText = "UPDATE Settings SET LastSave = @LastSave"
+                                        cmdD.Parameters.AddWithValue("@LastSave", openFile)
+                                        cmdD.ExecuteNonQuery()
+                                    Finally
+                                        cmdD.Connection.Close()
+                                        cmdD.Dispose()
+                                    End Try
 
                                     ' CleanStructure always runs before LoadGameBinary when a save
                                     ' is opened.
@@ -423,12 +426,15 @@ Public Class mainmenu
                                         Dim dbConD As String = "Data Source=" & My.Application.Info.DirectoryPath & "/app/data/gamesettings.db"
                                         Dim cmdD As New SQLiteCommand
                                         cmdD.Connection = New SQLiteConnection(dbConD)
-                                        cmdD.Connection.Open()
-                                        cmdD.CommandText = "UPDATE Settings SET LastSave = @LastSave"
-                                        cmdD.Parameters.AddWithValue("@LastSave", openFile)
-                                        cmdD.ExecuteNonQuery()
-                                        cmdD.Connection.Close()
-                                        cmdD.Dispose()
+                                        Try
+                                            cmdD.Connection.Open()
+                                            cmdD.CommandText = "UPDATE Settings SET LastSave = @LastSave"
+                                            cmdD.Parameters.AddWithValue("@LastSave", openFile)
+                                            cmdD.ExecuteNonQuery()
+                                        Finally
+                                            cmdD.Connection.Close()
+                                            cmdD.Dispose()
+                                        End Try
 
                                         ' The save is loaded a second time so the state reflects
                                         ' the downloaded files.

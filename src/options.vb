@@ -270,14 +270,17 @@ Public Class options
         ' update fails.
         g_UseDashboardName = HelperLib.getValueFromJSDataObject(jsonObj, "bVal")
 
-        scmd.Connection = New SQLiteConnection(sConString)
-        scmd.Connection.Open()
-        ' There is no WHERE clause, so every row in Settings gets the new value.
-        scmd.CommandText = "UPDATE Settings SET DashboardByName = @DashboardByName"
-        scmd.Parameters.AddWithValue("@DashboardByName", g_UseDashboardName)
-        scmd.ExecuteNonQuery()
-        scmd.Connection.Close()
-        scmd.Dispose()
+        Try
+            scmd.Connection = New SQLiteConnection(sConString)
+            scmd.Connection.Open()
+            ' There is no WHERE clause, so every row in Settings gets the new value.
+            scmd.CommandText = "UPDATE Settings SET DashboardByName = @DashboardByName"
+            scmd.Parameters.AddWithValue("@DashboardByName", g_UseDashboardName)
+            scmd.ExecuteNonQuery()
+        Finally
+            If scmd.Connection IsNot Nothing Then scmd.Connection.Close()
+            scmd.Dispose()
+        End Try
 
         Return Nothing
     End Function
