@@ -306,7 +306,7 @@ Partial Public Class playercard
                     CardLocation = i - 1
                     i = 1800
                 ElseIf i = 1800 Then
-                    CardLocation = 1799
+                    CardLocation = 1800
                 End If
             Next
 
