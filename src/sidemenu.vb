@@ -422,6 +422,7 @@ Public Class sidemenu
         Dim t As Integer, c As Integer
         Dim bOK As Boolean = True
         For t = 1 To ModGlobals.League.NumTeams
+            If bOK = False Then Exit For
             If ModGlobals.TeamList.Item(t).HumanOwned = True Then
                 ' An empty summer roster marks a failure, which the player scan below can confirm
                 ' or clear.
