@@ -664,8 +664,7 @@ Public Class editcoach
         r2.CoachStyle = iStyle
         r2.SetFirstName(sFirst)
         r2.SetLastName(sLast)
-        ' CInt throws if the age is not numeric.
-        r2.Age = CInt(sAge)
+        If IsNumeric(sAge) Then r2.Age = CInt(sAge)
         r2.Country = iCountry
         r2.IsGM = bManager
         r2.IsCoach = bCoachBefore

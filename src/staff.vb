@@ -838,7 +838,7 @@ Public Class staff
             lstParams.Add(New DataAccess.insertParameterSQLite With {.name = "@RefID", .value = 0})
             lstParams.Add(New DataAccess.insertParameterSQLite With {.name = "@MainTeam", .value = League.TeamLoaded})
             lstParams.Add(New DataAccess.insertParameterSQLite With {.name = "@SecondTeam", .value = 0})
-            lstParams.Add(New DataAccess.insertParameterSQLite With {.name = "@MainPlayer", .value = iFound})
+            lstParams.Add(New DataAccess.insertParameterSQLite With {.name = "@MainPlayer", .value = NonPlayerList.Item(intCoach).NonPlayerID})
 
             'c. which league?
             If League.TeamLoaded <= League.NumTeams Then
@@ -1488,8 +1488,8 @@ Public Class staff
         str1 &= "</div>"
 
         str1 &= "<div class='ui column' style='width:40%'>"
-        str1 &= "<div class='ui left labeled input'><div class='ui basic label'>First Name</div><input type='text' value='" & NonPlayerList.Item(intCoach).GetFirstName & "' id='txteditfirstname'></div><br /><br />"
-        str1 &= "<div class='ui left labeled input'><div class='ui basic label'>Last Name</div><input type='text' value='" & NonPlayerList.Item(intCoach).GetLastName & "' id='txteditlastname'></div><br /><br />"
+        str1 &= "<div class='ui left labeled input'><div class='ui basic label'>First Name</div><input type='text' value='" & System.Net.WebUtility.HtmlEncode(NonPlayerList.Item(intCoach).GetFirstName) & "' id='txteditfirstname'></div><br /><br />"
+        str1 &= "<div class='ui left labeled input'><div class='ui basic label'>Last Name</div><input type='text' value='" & System.Net.WebUtility.HtmlEncode(NonPlayerList.Item(intCoach).GetLastName) & "' id='txteditlastname'></div><br /><br />"
         str1 &= "<div class='ui left labeled input'><div class='ui basic label'>Age</div><input type='text' value='" & NonPlayerList.Item(intCoach).Age & "' id='txteditage'></div>"
         str1 &= "</div>"
 
@@ -1537,6 +1537,7 @@ Public Class staff
         Dim str2 As String
         Dim str3 As String
         Dim iStyle As Integer
+        Dim iAge As Integer
 
         str = HelperLib.getValueFromJSDataObject(jsonObj, "s1", Nothing)
         str2 = HelperLib.getValueFromJSDataObject(jsonObj, "s2", Nothing)
@@ -1546,7 +1547,7 @@ Public Class staff
         With NonPlayerList.Item(intCoach)
             .SetFirstName(str)
             .SetLastName(str2)
-            .Age = str3
+            If Integer.TryParse(str3, iAge) Then .Age = iAge
             .SetNonPlayerPhoto(sPhotoChosen)
             .CoachStyle = iStyle
         End With
