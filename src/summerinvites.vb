@@ -180,7 +180,7 @@ Public Class summerinvites
 
         intPlayerChosen = CInt(HelperLib.getValueFromJSDataObject(jsonObj, "iPlayer", Nothing))
         ' A missing or zero iPlayer changes nothing and returns an empty result.
-        If intPlayerChosen > 0 Then
+        If intPlayerChosen > 0 AndAlso iTeam > 0 AndAlso SummerTeamList.Item(iTeam).NumPlayers < 12 AndAlso PlayerList.Item(intPlayerChosen).OwnedBy = 0 Then
             ' NumPlayers is raised first, so the new player takes the next free slot. With 5
             ' players, the new one goes into slot 6.
             SummerTeamList.Item(iTeam).NumPlayers += 1
