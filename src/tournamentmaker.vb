@@ -158,6 +158,8 @@ Public Class tournamentmaker
                 sSeed = ""
                 sScore = ""
                 sLogo = ""
+                iTeam = 0
+                iYear = 0
             End If
 
             iNext = iNext + 1
@@ -180,6 +182,8 @@ Public Class tournamentmaker
                 sSeed2 = ""
                 sScore2 = ""
                 sLogo2 = ""
+                iTeam2 = 0
+                iYear2 = 0
             End If
 
             iTotal = iTotal + 1
@@ -259,6 +263,10 @@ Public Class tournamentmaker
         ' Cleared first so no earlier game's values survive this call.
         iTMHome = 0
         iTMAway = 0
+        iTMHomeSeed = 0
+        iTMAwaySeed = 0
+        iHome = 0
+        iAway = 0
 
         avail = False
         rSeeds = g_miscDB.loadDataListSQL("SELECT * FROM Scores")
