@@ -85,11 +85,16 @@ Public Class tournamentmakersetup
                                 dgOpen.Filter = "DDS:PB 2022 Tournaments|*.trn"
                                 'open the dialog
                                 iOpenVal = dgOpen.ShowDialog()
-                                ' Anything other than Cancel opens the file. SafeFileName keeps
-                                ' only the name and extension, not the folder.
+                                ' Anything other than Cancel opens the file when it is in the
+                                ' tournaments folder. SafeFileName keeps only the name and
+                                ' extension, not the folder.
                                 If (iOpenVal <> System.Windows.Forms.DialogResult.Cancel) Then
-                                    TMFile = dgOpen.SafeFileName
-                                    webui.GoToPage("tournamentmaker.html", True)
+                                    If String.Equals(Path.GetFullPath(Path.GetDirectoryName(dgOpen.FileName)), Path.GetFullPath(dgOpen.InitialDirectory), StringComparison.OrdinalIgnoreCase) Then
+                                        TMFile = dgOpen.SafeFileName
+                                        webui.GoToPage("tournamentmaker.html", True)
+                                    Else
+                                        g_webUI.executeJavaScript("_e.include.msgboxToast('Please choose a tournament from your /app/disk/tournaments directory!')")
+                                    End If
                                 End If
                             End Sub)
 
