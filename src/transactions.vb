@@ -62,6 +62,28 @@ Public Class transactions
 
         Return sSQL.ToString
     End Function
+    Private Function matchesFilter(sAction As String, iTranType As Integer) As Boolean
+        Dim iPos As Integer = -1
+        If iTranType = 0 Then Return True
+        If iTranType = 1 Then
+            iPos = sAction.IndexOf("trade")
+        ElseIf iTranType = 2 Then
+            iPos = sAction.IndexOf("sign")
+            If iPos >= 0 Then If sAction.IndexOf("assign") >= 0 Then iPos = -1
+            If iPos = -1 Then iPos = sAction.IndexOf("re-sign")
+            If iPos = -1 Then iPos = sAction.IndexOf("release")
+            If iPos = -1 Then iPos = sAction.IndexOf("fire")
+        ElseIf iTranType = 3 Then
+            iPos = sAction.IndexOf("assign")
+            If iPos = -1 Then iPos = sAction.IndexOf("recall")
+        ElseIf iTranType = 4 Then
+            iPos = sAction.IndexOf("option")
+            If iPos = -1 Then iPos = sAction.IndexOf("renounced")
+            If iPos = -1 Then iPos = sAction.IndexOf("qualifying")
+            If iPos = -1 Then iPos = sAction.IndexOf("extend")
+        End If
+        Return iPos <> -1
+    End Function
     Function loadPageItems(webui As WebUI, jsonObj As Object) As Object
         'Landing page
         Return New Dictionary(Of String, Object) From {{"league", League.LeagueLoaded}}
@@ -177,7 +199,7 @@ Public Class transactions
                 iTransNum = 0
                 iIndex = TransactionList.Count
                 While iIndex >= 1
-                    If TransactionList.Item(iIndex).GameDate = iCurrentDate And TransactionList.Item(iIndex).TeamID >= iTeamStartNum And TransactionList.Item(iIndex).TeamID <= iTeamEndNum Then
+                    If TransactionList.Item(iIndex).GameDate = iCurrentDate And TransactionList.Item(iIndex).TeamID >= iTeamStartNum And TransactionList.Item(iIndex).TeamID <= iTeamEndNum And matchesFilter(TransactionList.Item(iIndex).GetAction, iTranType) Then
                         iTransNum = iTransNum + 1
                         If iTransNum = 1 Then sBuilder.Append("<tr><td><b>" & ConvertFullDate(iCurrentDate, False) & "</b></td></tr>")
                         sBuilder.Append("<tr><td><image src='disk://graphics/logos/" & TeamList.Item(TransactionList.Item(iIndex).TeamID).GetLogoPath & "' height='15' width='15'> " & TransactionList.Item(iIndex).GetAction & "</td></tr>")
@@ -204,7 +226,7 @@ Public Class transactions
                 End If
                 iIndex = TransactionList.Count
                 While iIndex >= 1
-                    If TransactionList.Item(iIndex).GameDate = iCurrentDate And TransactionList.Item(iIndex).TeamID >= iTeamStartNum And TransactionList.Item(iIndex).TeamID <= iTeamEndNum Then
+                    If TransactionList.Item(iIndex).GameDate = iCurrentDate And TransactionList.Item(iIndex).TeamID >= iTeamStartNum And TransactionList.Item(iIndex).TeamID <= iTeamEndNum And matchesFilter(TransactionList.Item(iIndex).GetAction, iTranType) Then
                         iTransNum = iTransNum + 1
                         sBuilder.Append("<tr><td><image src='disk://graphics/logos/" & TeamList.Item(TransactionList.Item(iIndex).TeamID).GetLogoPath & "' height='15' width='15'> " & TransactionList.Item(iIndex).GetAction & "</td></tr>")
                     ElseIf TransactionList.Item(iIndex).GameDate < iCurrentDate Then
