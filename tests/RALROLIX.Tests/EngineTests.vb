@@ -227,4 +227,46 @@ Public Class EngineTests
         Assert.Contains(Champ(13, Function(p) p.ThreeScore2), webui.Execute("press ShowThree") & webui.Execute("show #3ptChamp"))
     End Sub
 
+    ''' <summary>
+    ''' The quick start's league with ten rookies and ten sophomores on its teams, two a position,
+    ''' and two more of each outside them: the All-Star setup takes those two for each squad's
+    ''' slots 11 and 12.
+    ''' </summary>
+    <Fact>
+    Public Sub TheAllStarSetupFillsTheRookieAndSophomoreBenchesFromOutsideTheLeague()
+        Dim sName As String = "AS" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        QuickStartLeague(sName)
+        Try
+            Dim lPlayers As List(Of clsPlayer) = Enumerable.Range(1, PlayerList.Count).Select(Function(i) PlayerList.Item(i)).Where(Function(p) p.TimeInjured = 0).ToList()
+            Dim lOutside As New List(Of clsPlayer)
+            ' a season's numbers for the squads, the 3-point contest and the coaches' teams
+            For i As Integer = 1 To PlayerList.Count
+                PlayerList.Item(i).SetExperience(3, 1)
+                With CurrentStatsList.Item(i)
+                    .PPG = 1 + i Mod 13 : .FG3PM = 1 : .FG3PPct = 30 + i Mod 13
+                End With
+            Next
+            For t As Integer = 1 To 44
+                TeamList.Item(t).Wins = t
+            Next
+            For iExp As Integer = 0 To 1
+                For iPos As Integer = 1 To 5
+                    For Each p As clsPlayer In lPlayers.Where(Function(x) x.GetExperience(1) = 3 And x.Position = iPos And x.TeamID >= 1 And x.TeamID <= League.NumTeams).Take(2).ToList()
+                        p.SetExperience(iExp, 1)
+                    Next
+                Next
+                For Each p As clsPlayer In lPlayers.Where(Function(x) x.GetExperience(1) = 3 And (x.TeamID = 0 Or x.TeamID > League.NumTeams)).Take(2).ToList()
+                    p.SetExperience(iExp, 1)
+                    lOutside.Add(p)
+                Next
+            Next
+            Assert.Equal(4, lOutside.Count)
+            Call New CAllStarSetup().Initialize()
+            Assert.All(lOutside.Take(2), Sub(p) Assert.True(p.RookieReserve))
+            Assert.All(lOutside.Skip(2), Sub(p) Assert.True(p.SophReserve))
+        Finally
+            RemoveSave(sName)
+        End Try
+    End Sub
+
 End Class
