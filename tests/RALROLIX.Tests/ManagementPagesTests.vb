@@ -234,6 +234,35 @@ Public Class ManagementPagesTests
     End Sub
 
     <Fact>
+    Public Sub SummerSigningsForAllTeamsEndWhenTheFreeAgentsLeftHaveNoCredits()
+        ' the summer invites' final pass with team 7's summer roster empty and the one free agent it
+        ' may invite at 0 credits, which no team picks
+        Dim oFree As List(Of clsPlayer) = Enumerable.Range(1, PlayerList.Count).Select(Function(i) PlayerList.Item(i)).Where(Function(p) p.TeamID = 0 And p.OwnedBy = 0).ToList()
+        Dim oLeft As clsPlayer = oFree.First(Function(p) p.Age <= 27 And p.GetExperience(1) <= 3 And p.Country = 1 And Not p.IsRFA And p.RightsHeld = 0)
+        Dim iSizes() As Integer = Enumerable.Range(1, League.NumTeams).Select(Function(t) SummerTeamList.Item(t).NumPlayers).ToArray()
+        Dim iCredits As Integer = oLeft.Credits
+        For Each p As clsPlayer In oFree
+            p.OwnedBy = -1
+        Next
+        oLeft.OwnedBy = 0 : oLeft.Credits = 0
+        For t As Integer = 1 To League.NumTeams
+            SummerTeamList.Item(t).NumPlayers = If(t = 7, 0, 12)
+        Next
+        Try
+            Assert.True(Task.Run(Sub() SignSummerLeague(True, True, False)).Wait(TimeSpan.FromSeconds(60)))
+            Assert.Equal(0, SummerTeamList.Item(7).NumPlayers)
+        Finally
+            For Each p As clsPlayer In oFree
+                p.OwnedBy = 0
+            Next
+            oLeft.Credits = iCredits
+            For t As Integer = 1 To League.NumTeams
+                SummerTeamList.Item(t).NumPlayers = iSizes(t - 1)
+            Next
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub SaveAsWritesTheLeagueUnderTheNewNameWithABackup()
         Dim sSettings As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "app", "data", "gamesettings.db")
         Dim oLast As Object
