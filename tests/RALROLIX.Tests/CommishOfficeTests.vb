@@ -78,6 +78,22 @@ Public Class CommishOfficeTests
     End Sub
 
     <Fact>
+    Public Sub ExportOtherNamesTheHighScorersOfAPlayedGame()
+        MakeLeague("CTBOX")
+        With ScheduleList(160).Item(1)
+            .HomeScore = 90 : .VisitorScore = 80 : .POTG = 1
+            .HomeHighPointsPlayer = 1 : .HomeHighPoints = 30 : .HomeHighReboundsPlayer = 2 : .HomeHighAssistsPlayer = 2
+            .VisitorHighPointsPlayer = 3 : .VisitorHighPoints = 25 : .VisitorHighReboundsPlayer = 4 : .VisitorHighAssistsPlayer = 4
+        End With
+        Call New commishoffice().loadExportOther(Nothing, Args())
+        Using db As New ElectricUI.Au.DataAccess.SQLite(Path.Combine(Saves, "CTBOX", "DB", "CTBOXboxedit.db"))
+            Dim dGame As Dictionary(Of String, Object) = Assert.Single(db.loadDataListSQL("SELECT * FROM Schedule"))
+            Assert.Equal("First1 Last1", CStr(dGame("HomeHighPointsPlayer")))
+            Assert.Equal("First3 Last3", CStr(dGame("VisitorHighPointsPlayer")))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ImportRefusesWhenTheFileIsMissing()
         MakeLeague("CTNOFILE")
         Dim dResult As Dictionary(Of String, Object) = New commishoffice().loadImportDB(Nothing, Args())
