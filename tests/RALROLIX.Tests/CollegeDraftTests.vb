@@ -69,4 +69,21 @@ Public Class CollegeDraftTests
         End Sub)
     End Sub
 
+    <Fact>
+    Public Sub CutsceneShowsAClassOfFewerThanTenRookies()
+        MakeLeague("HCUT")
+        Dim oRookie As New clsPlayer With {.PlayerID = 1, .TeamID = 500, .Credits = 900}
+        oRookie.SetFirstName("Rory") : oRookie.SetLastName("Rookie")
+        PlayerList.Add(oRookie)
+        Dim oScene As New cs_draft
+        Try
+            Dim dIntro As Dictionary(Of String, Object) = oScene.loadGetLogo(Nothing, Nothing)
+            Assert.Equal("Rory Rookie", dIntro("rookietext1"))
+            Assert.Equal("", dIntro("rookietext2"))
+            Assert.Equal("", oScene.loadGetRookie(Nothing, Fields("spot", 2))("rookieimage"))
+        Finally
+            RemoveSave("HCUT")
+        End Try
+    End Sub
+
 End Class
