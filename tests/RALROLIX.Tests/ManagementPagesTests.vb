@@ -263,6 +263,23 @@ Public Class ManagementPagesTests
     End Sub
 
     <Fact>
+    Public Sub SummerInviteToAFullRosterIsRefused()
+        Dim oSummer As clsTeam = SummerTeamList.Item(5)
+        Dim n As Integer = oSummer.NumPlayers
+        Dim oFree As clsPlayer = Enumerable.Range(1, PlayerList.Count).Select(Function(i) PlayerList.Item(i)).First(Function(p) p.TeamID = 0 And p.OwnedBy = 0)
+        AsUser()
+        oSummer.NumPlayers = 12
+        Try
+            Act("go summerinvites.html", "set iPlayer " & oFree.PlayerID, "press AddInvite")
+            Assert.Equal(12, oSummer.NumPlayers)
+            Assert.Equal(0, oFree.OwnedBy)
+        Finally
+            oSummer.NumPlayers = n
+            oFree.OwnedBy = 0
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub SaveAsWritesTheLeagueUnderTheNewNameWithABackup()
         Dim sSettings As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "app", "data", "gamesettings.db")
         Dim oLast As Object
