@@ -807,6 +807,26 @@ Public Class ManagementPagesTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ClearingTheSummerMatrixLeavesTheMainOne()
+        Dim iDay As Integer = League.GameDate
+        Dim oTeam As clsTeam = TeamList.Item(17), oSummer As clsTeam = SummerTeamList.Item(17)
+        AsCommissioner()
+        League.GameDate = 20
+        Try
+            Open("depth.html", 17)
+            Act("call returnItems", "set summer true", "press ChangeView", "press AISuggest")
+            Dim iMain() As Integer = Matrix(oTeam)
+            Assert.Contains(iMain, Function(x) x > 0)
+            Assert.Contains(Matrix(oSummer), Function(x) x > 0)
+            Act("press ClearMatrix")
+            Assert.True(Matrix(oSummer).All(Function(x) x = 0))
+            Assert.Equal(iMain, Matrix(oTeam))
+        Finally
+            League.GameDate = iDay
+        End Try
+    End Sub
+
 #End Region
 
 #Region "Strategy"
