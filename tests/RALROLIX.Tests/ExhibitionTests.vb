@@ -129,6 +129,37 @@ Public Class ExhibitionTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Players named O'Neal, played at full view (no fast forward, no frames): every scorer's,
+    ''' rebounder's or blocker's toast is a call with three whole JavaScript strings.
+    ''' </summary>
+    <Fact>
+    Public Sub AToastForAPlayerWithAnApostropheInHisNameIsAWholeScript()
+        MakeHistorical()
+        Try
+            Using cn As New SQLiteConnection("Data Source=" & Historical)
+                cn.Open()
+                Using cmd As New SQLiteCommand("UPDATE UniqueIDs SET LastName = @p0", cn)
+                    cmd.Parameters.AddWithValue("@p0", "O'Neal")
+                    cmd.ExecuteNonQuery()
+                End Using
+            End Using
+            StartMatchup(0)
+            g_webUI.Execute("call loadChangeSpeed {""iSpeed"":11}")
+            g_webUI.Execute("call loadUpdateOptions {""b1"":true,""b2"":true,""b3"":false,""b4"":false}")
+            Dim lToasts As New List(Of String)
+            For i As Integer = 1 To 40
+                lToasts.AddRange(Regex.Matches(g_webUI.Execute("call loadPlay {""bFF"":false}"), "^script: showInfoToast\(.*$", RegexOptions.Multiline).Cast(Of Match)().Select(Function(m) m.Value.TrimEnd()))
+                If lToasts.Count >= 3 Then Exit For
+            Next
+            Assert.NotEmpty(lToasts)
+            Assert.All(lToasts, Sub(t) Assert.Matches("^script: showInfoToast\('(?:[^'\\]|\\.)*', '(?:[^'\\]|\\.)*', '(?:[^'\\]|\\.)*'\)$", t))
+        Finally
+            ExhibGame = False
+            File.Delete(Historical)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub MatchupRefusesTheSameClubInTheSameSeason()
         MakeHistorical()
