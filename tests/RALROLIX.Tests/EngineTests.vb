@@ -5,7 +5,7 @@
 <Collection("League")>
 Public Class EngineTests
 
-    ''' <summary>dayschedule.3.vb's steps for a game of day 27 to 296 between teams up to 64.</summary>
+    ''' <summary>dayschedule.RunSim.vb's steps for a game of day 27 to 296 between teams up to 64.</summary>
     Private Shared Function SimulateTheDaysGame() As clsSchedule
         Dim oGame As clsSchedule = ScheduleList.Item(League.GameDate).Item(1)
         g_iProgress = 0
