@@ -14,34 +14,34 @@ Partial Module modProcesses
         Dim FTMod As Double
         Dim DevMod As Double
         Dim VetBon As Integer
-        Dim pkick As clsPlayer
+        Dim oPlayer As clsPlayer
 
         For i = 1 To PlayerList.Count
-            pkick = PlayerList.Item(i)
+            oPlayer = PlayerList.Item(i)
 
             ' Only players with fewer than 5 combined years in both experience slots are handled.
             ' Those matching no branch below keep Dev at 0 and get no growth, but their credits
             ' are still recalculated.
-            If pkick.GetExperience(1) + pkick.GetExperience(2) < 5 And pkick.TeamID <= 136 Then
+            If oPlayer.GetExperience(1) + oPlayer.GetExperience(2) < 5 And oPlayer.TeamID <= 136 Then
 
                 Dev = 0
 
                 ' And binds tighter than Or, so this reads as teams 1 to 32 or teams 65 to 136.
-                If pkick.TeamID > 0 And pkick.TeamID <= 32 _
-                    Or pkick.TeamID >= 65 And pkick.TeamID <= 136 Then
+                If oPlayer.TeamID > 0 And oPlayer.TeamID <= 32 _
+                    Or oPlayer.TeamID >= 65 And oPlayer.TeamID <= 136 Then
                     Dev = 30
 
                     ' Boom is checked first, so a player flagged for both boom and bust gets only
                     ' the boom bonus.
-                    If pkick.BoomYear >= 1 Then
+                    If oPlayer.BoomYear >= 1 Then
                         Dev = Dev + 40
-                    ElseIf pkick.BustYear >= 1 Then
+                    ElseIf oPlayer.BustYear >= 1 Then
                         Dev = Dev - 30
                     End If
 
                     ' This adds 10 per year in the first experience slot: 0 years adds 0, 2 years
                     ' adds 20.
-                    Dev = Dev + (10 * (pkick.GetExperience(1) - 1) + 10)
+                    Dev = Dev + (10 * (oPlayer.GetExperience(1) - 1) + 10)
 
                     ' CurrentStatsList is read at the same index as PlayerList, so both lists must
                     ' stay in the same order.
@@ -65,13 +65,13 @@ Partial Module modProcesses
                         Dev = Dev - 20
                     End If
 
-                    If pkick.WorkEthic >= 80 Then
+                    If oPlayer.WorkEthic >= 80 Then
                         Dev = Dev + 5
-                    ElseIf pkick.WorkEthic >= 60 Then
+                    ElseIf oPlayer.WorkEthic >= 60 Then
                         Dev = Dev + 3
-                    ElseIf pkick.WorkEthic >= 40 Then
+                    ElseIf oPlayer.WorkEthic >= 40 Then
                         Dev = Dev + 0
-                    ElseIf pkick.WorkEthic >= 20 Then
+                    ElseIf oPlayer.WorkEthic >= 20 Then
                         Dev = Dev - 3
                     Else
                         Dev = Dev - 5
@@ -91,24 +91,24 @@ Partial Module modProcesses
                         Dev = Dev - 5
                     End If
 
-                ElseIf pkick.TeamID >= 33 And pkick.TeamID <= 64 Then
+                ElseIf oPlayer.TeamID >= 33 And oPlayer.TeamID <= 64 Then
                     ' Teams 33 to 64 start lower, get smaller boom and bust swings, and have no
                     ' experience or minutes term.
                     Dev = 10
 
-                    If pkick.BoomYear >= 1 Then
+                    If oPlayer.BoomYear >= 1 Then
                         Dev = Dev + 15
-                    ElseIf pkick.BustYear >= 1 Then
+                    ElseIf oPlayer.BustYear >= 1 Then
                         Dev = Dev - 15
                     End If
 
-                    If pkick.WorkEthic >= 80 Then
+                    If oPlayer.WorkEthic >= 80 Then
                         Dev = Dev + 5
-                    ElseIf pkick.WorkEthic >= 60 Then
+                    ElseIf oPlayer.WorkEthic >= 60 Then
                         Dev = Dev + 3
-                    ElseIf pkick.WorkEthic >= 40 Then
+                    ElseIf oPlayer.WorkEthic >= 40 Then
                         Dev = Dev + 0
-                    ElseIf pkick.WorkEthic >= 20 Then
+                    ElseIf oPlayer.WorkEthic >= 20 Then
                         Dev = Dev - 3
                     Else
                         Dev = Dev - 5
@@ -126,22 +126,22 @@ Partial Module modProcesses
                         Dev = Dev - 5
                     End If
 
-                ElseIf pkick.TeamID = 0 And pkick.RightsHeld > 0 And pkick.Age <= 27 Then
+                ElseIf oPlayer.TeamID = 0 And oPlayer.RightsHeld > 0 And oPlayer.Age <= 27 Then
                     Dev = 10
 
-                    If pkick.BoomYear >= 1 Then
+                    If oPlayer.BoomYear >= 1 Then
                         Dev = Dev + 15
-                    ElseIf pkick.BustYear >= 1 Then
+                    ElseIf oPlayer.BustYear >= 1 Then
                         Dev = Dev - 15
                     End If
 
-                    If pkick.WorkEthic >= 80 Then
+                    If oPlayer.WorkEthic >= 80 Then
                         Dev = Dev + 5
-                    ElseIf pkick.WorkEthic >= 60 Then
+                    ElseIf oPlayer.WorkEthic >= 60 Then
                         Dev = Dev + 3
-                    ElseIf pkick.WorkEthic >= 40 Then
+                    ElseIf oPlayer.WorkEthic >= 40 Then
                         Dev = Dev + 0
-                    ElseIf pkick.WorkEthic >= 20 Then
+                    ElseIf oPlayer.WorkEthic >= 20 Then
                         Dev = Dev - 3
                     Else
                         Dev = Dev - 5
@@ -160,59 +160,59 @@ Partial Module modProcesses
                     ' potential. Example: current 50, potential 80, Dev 60 gives 50 + Int(30 * 0.6
                     ' / 3) = 56. A current value above potential moves down, since Int floors
                     ' negative values.
-                    pkick.SetBballIQ(CInt(pkick.GetBballIQ(1) + Int((pkick.GetBballIQ(2) - pkick.GetBballIQ(1)) * (Dev / 100) / 3)), 1)
-                    pkick.SetBlock(CInt(pkick.GetBlock(1) + Int((pkick.GetBlock(2) - pkick.GetBlock(1)) * (Dev / 100) / 3)), 1)
-                    pkick.SetDefender(CInt(pkick.GetDefender(1) + Int((pkick.GetDefender(2) - pkick.GetDefender(1)) * (Dev / 100) / 3)), 1)
-                    pkick.SetDiscipline(CInt(pkick.GetDiscipline(1) + Int((pkick.GetDiscipline(2) - pkick.GetDiscipline(1)) * (Dev / 100) / 3)), 1)
-                    pkick.SetDrawFoul(CInt(pkick.GetDrawFoul(1) + Int((pkick.GetDrawFoul(2) - pkick.GetDrawFoul(1)) * (Dev / 100) / 3)), 1)
-                    pkick.SetDReb(CInt(pkick.GetDReb(1) + Int((pkick.GetDReb(2) - pkick.GetDReb(1)) * (Dev / 100) / 3)), 1)
-                    pkick.SetFG_COR(CInt(pkick.GetFG_COR(1) + Int((pkick.GetFG_COR(2) - pkick.GetFG_COR(1)) * (Dev / 100) / 3)), 1)
-                    pkick.SetFG_ATB(CInt(pkick.GetFG_ATB(1) + Int((pkick.GetFG_ATB(2) - pkick.GetFG_ATB(1)) * (Dev / 100) / 3)), 1)
-                    pkick.SetFG_RA(CInt(pkick.GetFG_RA(1) + Int((pkick.GetFG_RA(2) - pkick.GetFG_RA(1)) * (Dev / 100) / 3)), 1)
-                    pkick.SetFG_ITP(CInt(pkick.GetFG_ITP(1) + Int((pkick.GetFG_ITP(2) - pkick.GetFG_ITP(1)) * (Dev / 100) / 3)), 1)
-                    pkick.SetFG_MID(CInt(pkick.GetFG_MID(1) + Int((pkick.GetFG_MID(2) - pkick.GetFG_MID(1)) * (Dev / 100) / 3)), 1)
-                    pkick.SetFT(CInt(pkick.GetFT(1) + Int((pkick.GetFT(2) - pkick.GetFT(1)) * (Dev / 100) / 3)), 1)
-                    pkick.SetHandling(CInt(pkick.GetHandling(1) + Int((pkick.GetHandling(2) - pkick.GetHandling(1)) * (Dev / 100) / 3)), 1)
-                    pkick.SetOReb(CInt(pkick.GetOReb(1) + Int((pkick.GetOReb(2) - pkick.GetOReb(1)) * (Dev / 100) / 3)), 1)
-                    pkick.SetPassing(CInt(pkick.GetPassing(1) + Int((pkick.GetPassing(2) - pkick.GetPassing(1)) * (Dev / 100) / 3)), 1)
-                    pkick.SetScoring(CInt(pkick.GetScoring(1) + Int((pkick.GetScoring(2) - pkick.GetScoring(1)) * (Dev / 100) / 3)), 1)
-                    pkick.SetSteal(CInt(pkick.GetSteal(1) + Int((pkick.GetSteal(2) - pkick.GetSteal(1)) * (Dev / 100) / 3)), 1)
+                    oPlayer.SetBballIQ(CInt(oPlayer.GetBballIQ(1) + Int((oPlayer.GetBballIQ(2) - oPlayer.GetBballIQ(1)) * (Dev / 100) / 3)), 1)
+                    oPlayer.SetBlock(CInt(oPlayer.GetBlock(1) + Int((oPlayer.GetBlock(2) - oPlayer.GetBlock(1)) * (Dev / 100) / 3)), 1)
+                    oPlayer.SetDefender(CInt(oPlayer.GetDefender(1) + Int((oPlayer.GetDefender(2) - oPlayer.GetDefender(1)) * (Dev / 100) / 3)), 1)
+                    oPlayer.SetDiscipline(CInt(oPlayer.GetDiscipline(1) + Int((oPlayer.GetDiscipline(2) - oPlayer.GetDiscipline(1)) * (Dev / 100) / 3)), 1)
+                    oPlayer.SetDrawFoul(CInt(oPlayer.GetDrawFoul(1) + Int((oPlayer.GetDrawFoul(2) - oPlayer.GetDrawFoul(1)) * (Dev / 100) / 3)), 1)
+                    oPlayer.SetDReb(CInt(oPlayer.GetDReb(1) + Int((oPlayer.GetDReb(2) - oPlayer.GetDReb(1)) * (Dev / 100) / 3)), 1)
+                    oPlayer.SetFG_COR(CInt(oPlayer.GetFG_COR(1) + Int((oPlayer.GetFG_COR(2) - oPlayer.GetFG_COR(1)) * (Dev / 100) / 3)), 1)
+                    oPlayer.SetFG_ATB(CInt(oPlayer.GetFG_ATB(1) + Int((oPlayer.GetFG_ATB(2) - oPlayer.GetFG_ATB(1)) * (Dev / 100) / 3)), 1)
+                    oPlayer.SetFG_RA(CInt(oPlayer.GetFG_RA(1) + Int((oPlayer.GetFG_RA(2) - oPlayer.GetFG_RA(1)) * (Dev / 100) / 3)), 1)
+                    oPlayer.SetFG_ITP(CInt(oPlayer.GetFG_ITP(1) + Int((oPlayer.GetFG_ITP(2) - oPlayer.GetFG_ITP(1)) * (Dev / 100) / 3)), 1)
+                    oPlayer.SetFG_MID(CInt(oPlayer.GetFG_MID(1) + Int((oPlayer.GetFG_MID(2) - oPlayer.GetFG_MID(1)) * (Dev / 100) / 3)), 1)
+                    oPlayer.SetFT(CInt(oPlayer.GetFT(1) + Int((oPlayer.GetFT(2) - oPlayer.GetFT(1)) * (Dev / 100) / 3)), 1)
+                    oPlayer.SetHandling(CInt(oPlayer.GetHandling(1) + Int((oPlayer.GetHandling(2) - oPlayer.GetHandling(1)) * (Dev / 100) / 3)), 1)
+                    oPlayer.SetOReb(CInt(oPlayer.GetOReb(1) + Int((oPlayer.GetOReb(2) - oPlayer.GetOReb(1)) * (Dev / 100) / 3)), 1)
+                    oPlayer.SetPassing(CInt(oPlayer.GetPassing(1) + Int((oPlayer.GetPassing(2) - oPlayer.GetPassing(1)) * (Dev / 100) / 3)), 1)
+                    oPlayer.SetScoring(CInt(oPlayer.GetScoring(1) + Int((oPlayer.GetScoring(2) - oPlayer.GetScoring(1)) * (Dev / 100) / 3)), 1)
+                    oPlayer.SetSteal(CInt(oPlayer.GetSteal(1) + Int((oPlayer.GetSteal(2) - oPlayer.GetSteal(1)) * (Dev / 100) / 3)), 1)
 
                 End If
 
                 ' Credits are computed after growth, so they use the updated ratings.
                 Cred = CalcCredits(i)
-                pkick.Credits = Cred
+                oPlayer.Credits = Cred
 
             End If
 
-            pkick = Nothing
+            oPlayer = Nothing
         Next i
 
         'Add boost to very young players who had a "boom year"
         If League.GameDate = 273 Then
             For i = 1 To PlayerList.Count
-                pkick = PlayerList.Item(i)
+                oPlayer = PlayerList.Item(i)
 
                 ' Only first-year players on a team from 1 to NumTeams qualify. The boost goes to
                 ' potential (slot 2), not current ratings.
-                If pkick.GetExperience(1) = 0 And pkick.BoomYear >= 1 And pkick.TeamID > 0 And pkick.TeamID <= League.NumTeams Then
-                    pkick.SetScoring(pkick.GetScoring(2) + 10, 2)
+                If oPlayer.GetExperience(1) = 0 And oPlayer.BoomYear >= 1 And oPlayer.TeamID > 0 And oPlayer.TeamID <= League.NumTeams Then
+                    oPlayer.SetScoring(oPlayer.GetScoring(2) + 10, 2)
 
-                    If pkick.Position <= 3 Then
-                        pkick.SetPassing(pkick.GetPassing(2) + 5, 2)
+                    If oPlayer.Position <= 3 Then
+                        oPlayer.SetPassing(oPlayer.GetPassing(2) + 5, 2)
                     Else
-                        pkick.SetDReb(pkick.GetDReb(2) + 5, 2)
+                        oPlayer.SetDReb(oPlayer.GetDReb(2) + 5, 2)
                     End If
 
                     ' All three potentials are clamped to 100 after the additions.
-                    If pkick.GetScoring(2) > 100 Then pkick.SetScoring(100, 2)
-                    If pkick.GetPassing(2) > 100 Then pkick.SetPassing(100, 2)
-                    If pkick.GetDReb(2) > 100 Then pkick.SetDReb(100, 2)
+                    If oPlayer.GetScoring(2) > 100 Then oPlayer.SetScoring(100, 2)
+                    If oPlayer.GetPassing(2) > 100 Then oPlayer.SetPassing(100, 2)
+                    If oPlayer.GetDReb(2) > 100 Then oPlayer.SetDReb(100, 2)
 
                 End If
 
-                pkick = Nothing
+                oPlayer = Nothing
             Next i
 
             If League.UseOutsideRookies = False Then
@@ -224,27 +224,27 @@ Partial Module modProcesses
                     ' this rookie.
                     DevRngMo = CInt(Int(Rnd() * 20 - 5))
 
-                    Dim pkick1 As clsRookie = RookieList.Item(i)
+                    Dim oRookie As clsRookie = RookieList.Item(i)
                     ' The growth fraction is 0.1 + 0.05 * Experience + DevRngMo / 100. Example:
                     ' Experience 2, DevRngMo 5 gives 0.25, so current 40 and potential 80 become
                     ' 50.
-                    pkick1.SetFG_COR(CInt(pkick1.GetFG_COR(1) + Int((pkick1.GetFG_COR(2) - pkick1.GetFG_COR(1)) * (0.1 + 0.05 * pkick1.Experience + DevRngMo / 100))), 1)
-                    pkick1.SetFG_ATB(CInt(pkick1.GetFG_ATB(1) + Int((pkick1.GetFG_ATB(2) - pkick1.GetFG_ATB(1)) * (0.1 + 0.05 * pkick1.Experience + DevRngMo / 100))), 1)
-                    pkick1.SetFG_RA(CInt(pkick1.GetFG_RA(1) + Int((pkick1.GetFG_RA(2) - pkick1.GetFG_RA(1)) * (0.1 + 0.05 * pkick1.Experience + DevRngMo / 100))), 1)
-                    pkick1.SetFG_ITP(CInt(pkick1.GetFG_ITP(1) + Int((pkick1.GetFG_ITP(2) - pkick1.GetFG_ITP(1)) * (0.1 + 0.05 * pkick1.Experience + DevRngMo / 100))), 1)
-                    pkick1.SetFG_MID(CInt(pkick1.GetFG_MID(1) + Int((pkick1.GetFG_MID(2) - pkick1.GetFG_MID(1)) * (0.1 + 0.05 * pkick1.Experience + DevRngMo / 100))), 1)
-                    pkick1.SetFT(CInt(pkick1.GetFT(1) + Int((pkick1.GetFT(2) - pkick1.GetFT(1)) * (0.1 + 0.05 * pkick1.Experience + DevRngMo / 100))), 1)
-                    pkick1.SetScoring(CInt(pkick1.GetScoring(1) + Int((pkick1.GetScoring(2) - pkick1.GetScoring(1)) * (0.1 + 0.05 * pkick1.Experience + DevRngMo / 100))), 1)
-                    pkick1.SetPassing(CInt(pkick1.GetPassing(1) + Int((pkick1.GetPassing(2) - pkick1.GetPassing(1)) * (0.1 + 0.05 * pkick1.Experience + DevRngMo / 100))), 1)
-                    pkick1.SetHandling(CInt(pkick1.GetHandling(1) + Int((pkick1.GetHandling(2) - pkick1.GetHandling(1)) * (0.1 + 0.05 * pkick1.Experience + DevRngMo / 100))), 1)
-                    pkick1.SetOReb(CInt(pkick1.GetOReb(1) + Int((pkick1.GetOReb(2) - pkick1.GetOReb(1)) * (0.1 + 0.05 * pkick1.Experience + DevRngMo / 100))), 1)
-                    pkick1.SetDReb(CInt(pkick1.GetDReb(1) + Int((pkick1.GetDReb(2) - pkick1.GetDReb(1)) * (0.1 + 0.05 * pkick1.Experience + DevRngMo / 100))), 1)
-                    pkick1.SetBlock(CInt(pkick1.GetBlock(1) + Int((pkick1.GetBlock(2) - pkick1.GetBlock(1)) * (0.1 + 0.05 * pkick1.Experience + DevRngMo / 100))), 1)
-                    pkick1.SetSteal(CInt(pkick1.GetSteal(1) + Int((pkick1.GetSteal(2) - pkick1.GetSteal(1)) * (0.1 + 0.05 * pkick1.Experience + DevRngMo / 100))), 1)
-                    pkick1.SetDefender(CInt(pkick1.GetDefender(1) + Int((pkick1.GetDefender(2) - pkick1.GetDefender(1)) * (0.1 + 0.05 * pkick1.Experience + DevRngMo / 100))), 1)
-                    pkick1.SetDiscipline(CInt(pkick1.GetDiscipline(1) + Int((pkick1.GetDiscipline(2) - pkick1.GetDiscipline(1)) * (0.1 + 0.05 * pkick1.Experience + DevRngMo / 100))), 1)
-                    pkick1.SetDrawFoul(CInt(pkick1.GetDrawFoul(1) + Int((pkick1.GetDrawFoul(2) - pkick1.GetDrawFoul(1)) * (0.1 + 0.05 * pkick1.Experience + DevRngMo / 100))), 1)
-                    pkick1.SetBballIQ(CInt(pkick1.GetBballIQ(1) + Int((pkick1.GetBballIQ(2) - pkick1.GetBballIQ(1)) * (0.1 + 0.05 * pkick1.Experience + DevRngMo / 100))), 1)
+                    oRookie.SetFG_COR(CInt(oRookie.GetFG_COR(1) + Int((oRookie.GetFG_COR(2) - oRookie.GetFG_COR(1)) * (0.1 + 0.05 * oRookie.Experience + DevRngMo / 100))), 1)
+                    oRookie.SetFG_ATB(CInt(oRookie.GetFG_ATB(1) + Int((oRookie.GetFG_ATB(2) - oRookie.GetFG_ATB(1)) * (0.1 + 0.05 * oRookie.Experience + DevRngMo / 100))), 1)
+                    oRookie.SetFG_RA(CInt(oRookie.GetFG_RA(1) + Int((oRookie.GetFG_RA(2) - oRookie.GetFG_RA(1)) * (0.1 + 0.05 * oRookie.Experience + DevRngMo / 100))), 1)
+                    oRookie.SetFG_ITP(CInt(oRookie.GetFG_ITP(1) + Int((oRookie.GetFG_ITP(2) - oRookie.GetFG_ITP(1)) * (0.1 + 0.05 * oRookie.Experience + DevRngMo / 100))), 1)
+                    oRookie.SetFG_MID(CInt(oRookie.GetFG_MID(1) + Int((oRookie.GetFG_MID(2) - oRookie.GetFG_MID(1)) * (0.1 + 0.05 * oRookie.Experience + DevRngMo / 100))), 1)
+                    oRookie.SetFT(CInt(oRookie.GetFT(1) + Int((oRookie.GetFT(2) - oRookie.GetFT(1)) * (0.1 + 0.05 * oRookie.Experience + DevRngMo / 100))), 1)
+                    oRookie.SetScoring(CInt(oRookie.GetScoring(1) + Int((oRookie.GetScoring(2) - oRookie.GetScoring(1)) * (0.1 + 0.05 * oRookie.Experience + DevRngMo / 100))), 1)
+                    oRookie.SetPassing(CInt(oRookie.GetPassing(1) + Int((oRookie.GetPassing(2) - oRookie.GetPassing(1)) * (0.1 + 0.05 * oRookie.Experience + DevRngMo / 100))), 1)
+                    oRookie.SetHandling(CInt(oRookie.GetHandling(1) + Int((oRookie.GetHandling(2) - oRookie.GetHandling(1)) * (0.1 + 0.05 * oRookie.Experience + DevRngMo / 100))), 1)
+                    oRookie.SetOReb(CInt(oRookie.GetOReb(1) + Int((oRookie.GetOReb(2) - oRookie.GetOReb(1)) * (0.1 + 0.05 * oRookie.Experience + DevRngMo / 100))), 1)
+                    oRookie.SetDReb(CInt(oRookie.GetDReb(1) + Int((oRookie.GetDReb(2) - oRookie.GetDReb(1)) * (0.1 + 0.05 * oRookie.Experience + DevRngMo / 100))), 1)
+                    oRookie.SetBlock(CInt(oRookie.GetBlock(1) + Int((oRookie.GetBlock(2) - oRookie.GetBlock(1)) * (0.1 + 0.05 * oRookie.Experience + DevRngMo / 100))), 1)
+                    oRookie.SetSteal(CInt(oRookie.GetSteal(1) + Int((oRookie.GetSteal(2) - oRookie.GetSteal(1)) * (0.1 + 0.05 * oRookie.Experience + DevRngMo / 100))), 1)
+                    oRookie.SetDefender(CInt(oRookie.GetDefender(1) + Int((oRookie.GetDefender(2) - oRookie.GetDefender(1)) * (0.1 + 0.05 * oRookie.Experience + DevRngMo / 100))), 1)
+                    oRookie.SetDiscipline(CInt(oRookie.GetDiscipline(1) + Int((oRookie.GetDiscipline(2) - oRookie.GetDiscipline(1)) * (0.1 + 0.05 * oRookie.Experience + DevRngMo / 100))), 1)
+                    oRookie.SetDrawFoul(CInt(oRookie.GetDrawFoul(1) + Int((oRookie.GetDrawFoul(2) - oRookie.GetDrawFoul(1)) * (0.1 + 0.05 * oRookie.Experience + DevRngMo / 100))), 1)
+                    oRookie.SetBballIQ(CInt(oRookie.GetBballIQ(1) + Int((oRookie.GetBballIQ(2) - oRookie.GetBballIQ(1)) * (0.1 + 0.05 * oRookie.Experience + DevRngMo / 100))), 1)
 
                     'Generate & set CURRENT credits value.
                     'Assume 1/4 avg overall growth of peak attribute values.
@@ -254,12 +254,12 @@ Partial Module modProcesses
                     DevRngMo = CInt(Int(Rnd() * 20) - 10)
 
                     ' Example: scoring potential 80 gives 15.
-                    Temp = (pkick1.GetScoring(2) - 20) / 4
+                    Temp = (oRookie.GetScoring(2) - 20) / 4
 
                     ' This is the drive share of all shot preferences as a whole percent. It is
                     ' set only when the sum is positive, so the division never sees zero.
-                    If pkick1.GetPrefDriveShot(1) > 0 And pkick1.GetPrefDriveShot(1) + pkick1.GetPrefPostUp(1) + pkick1.GetPrefPullUp(1) + pkick1.GetPrefCS(1) > 0 Then
-                        FTMod = pkick1.GetPrefDriveShot(1) / (pkick1.GetPrefDriveShot(1) + pkick1.GetPrefPostUp(1) + pkick1.GetPrefPullUp(1) + pkick1.GetPrefCS(1))
+                    If oRookie.GetPrefDriveShot(1) > 0 And oRookie.GetPrefDriveShot(1) + oRookie.GetPrefPostUp(1) + oRookie.GetPrefPullUp(1) + oRookie.GetPrefCS(1) > 0 Then
+                        FTMod = oRookie.GetPrefDriveShot(1) / (oRookie.GetPrefDriveShot(1) + oRookie.GetPrefPostUp(1) + oRookie.GetPrefPullUp(1) + oRookie.GetPrefCS(1))
                         FTMod = Int(FTMod * 100)
                     Else
                         FTMod = 0
@@ -267,10 +267,10 @@ Partial Module modProcesses
 
                     ' The paint term uses the average of FG_RA and FG_ITP. The drive share is
                     ' added to the paint weight and taken from the ATB weight.
-                    DevMod = ((pkick1.GetFG_RA(1) + pkick1.GetFG_ITP(1)) / 200) * (pkick1.GetLocPaint(1) + FTMod) _
-                        + (pkick1.GetFG_MID(1) / 100) * pkick1.GetLocMidrange(1) _
-                        + (pkick1.GetFG_COR(1) / 100) * pkick1.GetLocCorner(1) _
-                        + (pkick1.GetFG_ATB(1) / 100) * (pkick1.GetLocATB(1) - FTMod)
+                    DevMod = ((oRookie.GetFG_RA(1) + oRookie.GetFG_ITP(1)) / 200) * (oRookie.GetLocPaint(1) + FTMod) _
+                        + (oRookie.GetFG_MID(1) / 100) * oRookie.GetLocMidrange(1) _
+                        + (oRookie.GetFG_COR(1) / 100) * oRookie.GetLocCorner(1) _
+                        + (oRookie.GetFG_ATB(1) / 100) * (oRookie.GetLocATB(1) - FTMod)
 
                     Dim ScDevPot As Double
                     Dim PaDevPot As Double
@@ -280,11 +280,11 @@ Partial Module modProcesses
 
                     ' (potential - 30) / 70 maps 30 to 0 and 100 to 1 before weighting. Example:
                     ' scoring potential 65 gives 0.5 * 30 = 15.
-                    ScDevPot = ((pkick1.GetScoring(2) - 30) / 70) * 30
-                    PaDevPot = ((pkick1.GetPassing(2) - 30) / 70) * 11
-                    ReDevPot = ((pkick1.GetOReb(2) - 30) / 70) * 4.5 + ((pkick1.GetDReb(2) - 30) / 70) * 11
-                    BkDevPot = ((pkick1.GetBlock(2) - 30) / 70) * 3.5
-                    StDevPot = ((pkick1.GetSteal(2) - 30) / 70) * 2.5
+                    ScDevPot = ((oRookie.GetScoring(2) - 30) / 70) * 30
+                    PaDevPot = ((oRookie.GetPassing(2) - 30) / 70) * 11
+                    ReDevPot = ((oRookie.GetOReb(2) - 30) / 70) * 4.5 + ((oRookie.GetDReb(2) - 30) / 70) * 11
+                    BkDevPot = ((oRookie.GetBlock(2) - 30) / 70) * 3.5
+                    StDevPot = ((oRookie.GetSteal(2) - 30) / 70) * 2.5
 
                     Dim HnDevPot As Double
                     Dim FTDevPot As Double
@@ -292,13 +292,13 @@ Partial Module modProcesses
 
                     ' Example: handling potential 99 gives a divisor of 4.5, so this is PaDevPot /
                     ' 4.5.
-                    HnDevPot = PaDevPot / ((pkick1.GetHandling(2) - 29) / 70 * 4.5)
+                    HnDevPot = PaDevPot / ((oRookie.GetHandling(2) - 29) / 70 * 4.5)
                     ' This is scaled by the missed free-throw share. Example: FT 70, scoring
                     ' potential 70, draw foul 50 gives 0.3 * (3 + 11) = 4.2.
-                    FTDevPot = (((100 - pkick1.GetFT(1)) / 100) * ((pkick1.GetScoring(2) - 20) * 0.06 + pkick1.GetDrawFoul(1) * 0.22))
+                    FTDevPot = (((100 - oRookie.GetFT(1)) / 100) * ((oRookie.GetScoring(2) - 20) * 0.06 + oRookie.GetDrawFoul(1) * 0.22))
                     DeDevPot = (1 - DevMod) * Temp
 
-                    If pkick1.GetDefender(2) >= 85 Then
+                    If oRookie.GetDefender(2) >= 85 Then
                         VetBon = 150
                     Else
                         VetBon = 0
@@ -312,8 +312,8 @@ Partial Module modProcesses
 
                     ' Rookie credits are never below 1.
                     If Cred <= 0 Then Cred = 1
-                    pkick1.Credits = Cred
-                    pkick1 = Nothing
+                    oRookie.Credits = Cred
+                    oRookie = Nothing
                 Next i
             End If
 
