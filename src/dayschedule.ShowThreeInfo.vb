@@ -76,14 +76,14 @@ Partial Public Class dayschedule
                 ctxt = ctxt & "</div>"
                 ctxt = ctxt & "</div>"
                 ctxt = ctxt & "</div>"
-                webui.html("#3ptRnd1Img_" & CStr(k), ctxt & Nothing, False)
+                webui.html("#3ptRnd1Img_" & CStr(k), ctxt, False)
 
                 'Info
                 ctxt = "<h4>" & PlayerList(j).GetFirstName() & " " & PlayerList(j).GetLastName() & " - " & ConvertPosition(PlayerList(j).Position) & "</h4>"
                 ' The first round shows and ranks by ThreeScore1; the finalists below show
                 ' ThreeScore2.
                 ctxt = ctxt & "<h3>Score : " & PlayerList(j).ThreeScore1 & "</h3>"
-                webui.html("#3ptRnd1_" & CStr(k), ctxt & Nothing, False)
+                webui.html("#3ptRnd1_" & CStr(k), ctxt, False)
 
                 ' Keeps the three best first-round scores in descending order in slots 1 to 3,
                 ' shifting lower entries down. Slots start at 0 and a contestant enters only with
@@ -153,12 +153,12 @@ Partial Public Class dayschedule
             ctxt = ctxt & "</div>"
 
 
-            webui.html("#3ptRnd2Img_" & CStr(k), ctxt & Nothing, False)
+            webui.html("#3ptRnd2Img_" & CStr(k), ctxt, False)
 
             'Info
             ctxt = "<h4>" & PlayerList(PlayerIDList(z - 7)).GetFirstName() & " " & PlayerList(PlayerIDList(z - 7)).GetLastName() & "</h4>"
             ctxt = ctxt & "<h3>Score : " & PlayerList(PlayerIDList(z - 7)).ThreeScore2 & "</h3>"
-            webui.html("#3ptRnd2_" & CStr(k), ctxt & Nothing, False)
+            webui.html("#3ptRnd2_" & CStr(k), ctxt, False)
 
 
         Next
@@ -196,7 +196,7 @@ Partial Public Class dayschedule
             ctxt = ctxt & "</div>"
             ctxt = ctxt & "</div>"
         ' The champion panel repeats the photo and jersey markup used for both rounds.
-        webui.html("#3ptChampImg", ctxt & Nothing, False)
+        webui.html("#3ptChampImg", ctxt, False)
 
         'Info
         ctxt = "<h3>" & PlayerList(PlayerIDList(z)).GetFirstName() & " " & PlayerList(PlayerIDList(z)).GetLastName() & "</h4>"
@@ -205,7 +205,7 @@ Partial Public Class dayschedule
             ctxt = ctxt & "<image src='disk://graphics/logos/" & TeamList(PlayerList(PlayerIDList(z)).TeamID).GetLogoPath() & "' style='position:fixed; top:860px; left:1715px; height:150px; width:150px; opacity:1.0'>"
         End If
         ctxt = ctxt & "<img src='exe://dayschedule/threepoint.png' style='position:fixed; top:880px; left:260px'></center>"
-        webui.html("#3ptChamp", ctxt & Nothing, False)
+        webui.html("#3ptChamp", ctxt, False)
 
         ' Called only after every contestant, finalist and champion element has been filled, so
         ' the reveal animation plays over complete content.
