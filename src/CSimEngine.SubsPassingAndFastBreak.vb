@@ -200,9 +200,9 @@ Partial Public Class CSimEngine
 
         For x = 0 To 1
             If (x = 0 And HomeControl = 0) Or (x = 1 And VisitorControl = 0) Then
-                If bPlayerOut And lEvent = CInt(x) Then
+                If bPlayerOut And lEvent = x Then
                     lstatus = 26 'bench guys go in
-                ElseIf bPlayerOut And lEvent <> CInt(x) Then
+                ElseIf bPlayerOut And lEvent <> x Then
                     lstatus = ((mWorking.Quarter - 1) * 6) + lMinStart
                 End If
                 For o = 1 To 5
@@ -219,9 +219,9 @@ Partial Public Class CSimEngine
 
         For x = 0 To 1
             If (x = 0 And HomeControl = 0) Or (x = 1 And VisitorControl = 0) Then
-                If bPlayerOut And lEvent = CInt(x) Then
+                If bPlayerOut And lEvent = x Then
                     lstatus = 26
-                ElseIf bPlayerOut And lEvent <> CInt(x) Then
+                ElseIf bPlayerOut And lEvent <> x Then
                     lstatus = ((mWorking.Quarter - 1) * 6) + lMinStart
                 End If
                 For o = 1 To 5
@@ -245,9 +245,9 @@ Partial Public Class CSimEngine
 
         For x = 0 To 1
             If (x = 0 And HomeControl = 0) Or (x = 1 And VisitorControl = 0) Then
-                If bPlayerOut And lEvent = CInt(x) Then
+                If bPlayerOut And lEvent = x Then
                     lstatus = 26 'bench guys go in
-                ElseIf bPlayerOut And lEvent <> CInt(x) Then
+                ElseIf bPlayerOut And lEvent <> x Then
                     lstatus = ((mWorking.Quarter - 1) * 6) + lMinStart
                 End If
                 For o = 1 To 5
@@ -269,9 +269,9 @@ Partial Public Class CSimEngine
 
         For x = 0 To 1
             If (x = 0 And HomeControl = 0) Or (x = 1 And VisitorControl = 0) Then
-                If bPlayerOut And lEvent = CInt(x) Then
+                If bPlayerOut And lEvent = x Then
                     lstatus = 26
-                ElseIf bPlayerOut And lEvent <> CInt(x) Then
+                ElseIf bPlayerOut And lEvent <> x Then
                     lstatus = ((mWorking.Quarter - 1) * 6) + lMinStart
                 End If
                 For o = 1 To 5

@@ -493,7 +493,7 @@ Partial Module ModGlobals
 
         ' The sign of percent chooses the target, and then only its size is used.
         Dim sign As Integer = If((percent < 0), 0, 255)
-        percent = If((percent < 0), percent * (CDbl(-1)), CDbl(percent))
+        percent = If((percent < 0), percent * -1, percent)
 
         ' Each channel becomes c + round((target - c) * p). Adding &H1000000 and then dropping the
         ' first hex digit keeps leading zeros, so the result always has six digits. For example,

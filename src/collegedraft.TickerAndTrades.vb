@@ -288,7 +288,7 @@ Partial Public Class collegedraft
 
         ' Every slot starts as "0", so a slot left unfilled reads "0".
         For i = 1 To ModGlobals.League.NumTeams
-            Me.sDraftOrder(i) = CStr(0)
+            Me.sDraftOrder(i) = "0"
         Next i
 
         ' y keeps the count of unseeded teams, which is the offset where the seeded teams begin.

@@ -199,9 +199,9 @@ Partial Public Class gamescreen
             If (x = 0 And HomeControl = 0) Or (x = 1 And VisitorControl = 0) Or AutoSub Then
                 ' lstatus is recomputed per team because only the leading team in a blowout uses
                 ' bench column 26; the trailing team keeps its quarter column.
-                If bPlayerOut And lEvent = CInt(x) Then
+                If bPlayerOut And lEvent = x Then
                     lstatus = 26 'bench guys go in
-                ElseIf bPlayerOut And lEvent <> CInt(x) Then
+                ElseIf bPlayerOut And lEvent <> x Then
                     lstatus = ((mWorking.Quarter - 1) * 6) + lMinStart
                 End If
                 For o = 1 To 5
@@ -222,9 +222,9 @@ Partial Public Class gamescreen
         'pass two - fill in any missing players just based on position 
         For x = 0 To 1
             If (x = 0 And HomeControl = 0) Or (x = 1 And VisitorControl = 0) Or AutoSub Then
-                If bPlayerOut And lEvent = CInt(x) Then
+                If bPlayerOut And lEvent = x Then
                     lstatus = 26
-                ElseIf bPlayerOut And lEvent <> CInt(x) Then
+                ElseIf bPlayerOut And lEvent <> x Then
                     lstatus = ((mWorking.Quarter - 1) * 6) + lMinStart
                 End If
                 For o = 1 To 5
@@ -255,9 +255,9 @@ Partial Public Class gamescreen
         'pass 3 - fill in any missing legal players just based on position 
         For x = 0 To 1
             If (x = 0 And HomeControl = 0) Or (x = 1 And VisitorControl = 0) Or AutoSub Then
-                If bPlayerOut And lEvent = CInt(x) Then
+                If bPlayerOut And lEvent = x Then
                     lstatus = 26 'bench guys go in
-                ElseIf bPlayerOut And lEvent <> CInt(x) Then
+                ElseIf bPlayerOut And lEvent <> x Then
                     lstatus = ((mWorking.Quarter - 1) * 6) + lMinStart
                 End If
                 For o = 1 To 5
@@ -283,9 +283,9 @@ Partial Public Class gamescreen
         'pass 4 - catch anyone who might be tired at this point
         For x = 0 To 1
             If (x = 0 And HomeControl = 0) Or (x = 1 And VisitorControl = 0) Or AutoSub Then
-                If bPlayerOut And lEvent = CInt(x) Then
+                If bPlayerOut And lEvent = x Then
                     lstatus = 26
-                ElseIf bPlayerOut And lEvent <> CInt(x) Then
+                ElseIf bPlayerOut And lEvent <> x Then
                     lstatus = ((mWorking.Quarter - 1) * 6) + lMinStart
                 End If
                 For o = 1 To 5

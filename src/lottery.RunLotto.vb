@@ -603,10 +603,10 @@ Partial Public Class lottery
 
         i = 1 'sort non-playoff teams by record
         For j = 1 To League.NumTeams
-            If TeamList.Item(CInt(j)).PlayoffSeed = 0 Then
+            If TeamList.Item(j).PlayoffSeed = 0 Then
                 ' Losses are padded to two digits because the keys compare as text: "09" sorts
                 ' before "10", while "9" would not.
-                Call TempSortList.Add(TeamList.Item(CInt(j)).TeamID, Format(TeamList.Item(CInt(j)).Losses, "00"))
+                Call TempSortList.Add(TeamList.Item(j).TeamID, Format(TeamList.Item(j).Losses, "00"))
                 i = i + 1
             End If
         Next j
@@ -614,7 +614,7 @@ Partial Public Class lottery
         TempSortList.Sort()
 
         For j = 1 To League.NumTeams
-            sDraftOrder(CInt(j)) = CStr(0)
+            sDraftOrder(j) = "0"
         Next j
         ' Reads from the last list item back to the first, so sDraftOrder gets the sorted order
         ' reversed.
@@ -623,15 +623,15 @@ Partial Public Class lottery
         ' non-playoff teams the first playoff team lands in slot 15.
         iFirstIndex = TempSortList.Count
         For j = 1 To TempSortList.Count
-            sDraftOrder(CInt(j)) = TempSortList.Item(key)
+            sDraftOrder(j) = TempSortList.Item(key)
             key = key - 1
         Next j
         TempSortList.Clear()
 
         i = 1 'sort playoff teams by record
         For j = 1 To League.NumTeams
-            If TeamList.Item(CInt(j)).PlayoffSeed > 0 Then
-                Call TempSortList.Add(TeamList.Item(CInt(j)).TeamID, Format(TeamList.Item(CInt(j)).Losses, "00"))
+            If TeamList.Item(j).PlayoffSeed > 0 Then
+                Call TempSortList.Add(TeamList.Item(j).TeamID, Format(TeamList.Item(j).Losses, "00"))
                 i = i + 1
             End If
         Next j

@@ -218,7 +218,7 @@ Partial Module modProcesses
         Application.DoEvents()
         BestRecord.Sort()
         For i = 1 To League.NumTeams
-            sDraftOrder_Sim(i) = CStr(0)
+            sDraftOrder_Sim(i) = "0"
         Next i
         BestTeamCanFind = BestRecord.Count
         j = BestRecord.Count
