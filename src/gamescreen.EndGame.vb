@@ -7,7 +7,7 @@ Partial Public Class gamescreen
 
         Dim v As Integer
         Dim w As Integer
-        Dim tempvar As Integer
+        Dim iBestGameScore As Integer
         Dim u As Integer
         Dim i As Integer
         Dim x As Integer
@@ -20,12 +20,12 @@ Partial Public Class gamescreen
         Dim outf As String
 
         Dim POTGID As Integer
-        Dim tempvar2 As Integer
-        Dim tempvar8 As Integer
-        Dim tempvar9 As Integer
-        Dim tempvar10 As Double
-        Dim tempvar11 As Integer
-        Dim tempvar12 As Integer
+        Dim iGameScore As Integer
+        Dim iLeaderValue As Integer
+        Dim iGamesToday As Integer
+        Dim dAttendancePct As Double
+        Dim iPlayoffRound As Integer
+        Dim iHomeID As Integer
         Dim prms As New List(Of insertParameterSQLite)()
         Dim sToExec As String
 
@@ -91,57 +91,57 @@ Partial Public Class gamescreen
             ' Starts at 0 and uses a strict comparison, so a player needs a positive score to be
             ' picked, and on a tie the first slot scanned keeps it. If nobody scores above 0, e
             ' and o keep their starting 0, and POTGID is read from mPlayers(0, 0).
-            tempvar = 0
+            iBestGameScore = 0
             ' The winning side is scanned first. Any score not strictly greater than home means
             ' the visitor is treated as the winner, here and in every win/loss branch below.
             If mWorking.ScoreHome > mWorking.ScoreAway Then
                 v = 0
                 For w = 1 To 12
-                    tempvar2 = 0
+                    iGameScore = 0
                     ' Player-of-the-game score is points*2 + rebounds + assists + steals*2 +
                     ' blocks*2. For example, 20 pts, 10 reb, 5 ast, 2 stl and 1 blk give
                     ' 40+10+5+4+2 = 61. WeekScore and MonthScore use the same formula.
-                    tempvar2 = mStats(v, w).Points * 2 + mStats(v, w).ORebs + mStats(v, w).DRebs + mStats(v, w).Assists + mStats(v, w).Steals * 2 + mStats(v, w).Blocks * 2
-                    If tempvar2 > tempvar Then
+                    iGameScore = mStats(v, w).Points * 2 + mStats(v, w).ORebs + mStats(v, w).DRebs + mStats(v, w).Assists + mStats(v, w).Steals * 2 + mStats(v, w).Blocks * 2
+                    If iGameScore > iBestGameScore Then
                         e = v
                         o = w
-                        tempvar = tempvar2
+                        iBestGameScore = iGameScore
                     End If
                 Next w
 
                 v = 1
                 For w = 1 To 12
-                    tempvar2 = 0
-                    tempvar2 = mStats(v, w).Points * 2 + mStats(v, w).ORebs + mStats(v, w).DRebs + mStats(v, w).Assists + mStats(v, w).Steals * 2 + mStats(v, w).Blocks * 2
+                    iGameScore = 0
+                    iGameScore = mStats(v, w).Points * 2 + mStats(v, w).ORebs + mStats(v, w).DRebs + mStats(v, w).Assists + mStats(v, w).Steals * 2 + mStats(v, w).Blocks * 2
                     ' A player from the losing side replaces the current pick only if his score is
                     ' more than double the winner's best. If the winner's best is 30, he needs 61
                     ' or more.
-                    If tempvar2 > tempvar * 2 Then
+                    If iGameScore > iBestGameScore * 2 Then
                         e = v
                         o = w
-                        tempvar = tempvar2
+                        iBestGameScore = iGameScore
                     End If
                 Next w
             Else
                 v = 1
                 For w = 1 To 12
-                    tempvar2 = 0
-                    tempvar2 = mStats(v, w).Points * 2 + mStats(v, w).ORebs + mStats(v, w).DRebs + mStats(v, w).Assists + mStats(v, w).Steals * 2 + mStats(v, w).Blocks * 2
-                    If tempvar2 > tempvar Then
+                    iGameScore = 0
+                    iGameScore = mStats(v, w).Points * 2 + mStats(v, w).ORebs + mStats(v, w).DRebs + mStats(v, w).Assists + mStats(v, w).Steals * 2 + mStats(v, w).Blocks * 2
+                    If iGameScore > iBestGameScore Then
                         e = v
                         o = w
-                        tempvar = tempvar2
+                        iBestGameScore = iGameScore
                     End If
                 Next w
 
                 v = 0
                 For w = 1 To 12
-                    tempvar2 = 0
-                    tempvar2 = mStats(v, w).Points * 2 + mStats(v, w).ORebs + mStats(v, w).DRebs + mStats(v, w).Assists + mStats(v, w).Steals * 2 + mStats(v, w).Blocks * 2
-                    If tempvar2 > tempvar * 2 Then
+                    iGameScore = 0
+                    iGameScore = mStats(v, w).Points * 2 + mStats(v, w).ORebs + mStats(v, w).DRebs + mStats(v, w).Assists + mStats(v, w).Steals * 2 + mStats(v, w).Blocks * 2
+                    If iGameScore > iBestGameScore * 2 Then
                         e = v
                         o = w
-                        tempvar = tempvar2
+                        iBestGameScore = iGameScore
                     End If
                 Next w
             End If
@@ -215,7 +215,7 @@ Partial Public Class gamescreen
             End If
 
             'find player leaders (sigh)
-            tempvar8 = 0
+            iLeaderValue = 0
             ' Leader slots start at 0 and use strict comparisons, so ties keep the first player
             ' listed. A side where nobody recorded the stat keeps slot 0.
             Dim hp As Object = 0
@@ -227,58 +227,58 @@ Partial Public Class gamescreen
 
             'home team
             For w = 1 To 12
-                If mStats(0, w).Points > tempvar8 Then
-                    tempvar8 = mStats(0, w).Points
+                If mStats(0, w).Points > iLeaderValue Then
+                    iLeaderValue = mStats(0, w).Points
                     hp = w
                 End If
             Next w
 
-            tempvar8 = 0
+            iLeaderValue = 0
             For w = 1 To 12
-                If mStats(0, w).Assists > tempvar8 Then
-                    tempvar8 = mStats(0, w).Assists
+                If mStats(0, w).Assists > iLeaderValue Then
+                    iLeaderValue = mStats(0, w).Assists
                     ha = w
                 End If
             Next w
 
-            tempvar8 = 0
+            iLeaderValue = 0
             For w = 1 To 12
-                If mStats(0, w).ORebs + mStats(0, w).DRebs > tempvar8 Then
-                    tempvar8 = mStats(0, w).ORebs + mStats(0, w).DRebs
+                If mStats(0, w).ORebs + mStats(0, w).DRebs > iLeaderValue Then
+                    iLeaderValue = mStats(0, w).ORebs + mStats(0, w).DRebs
                     hr = w
                 End If
             Next w
 
             'visitor team
-            tempvar8 = 0
+            iLeaderValue = 0
             For w = 1 To 12
-                If mStats(1, w).Points > tempvar8 Then
-                    tempvar8 = mStats(1, w).Points
+                If mStats(1, w).Points > iLeaderValue Then
+                    iLeaderValue = mStats(1, w).Points
                     p = w
                 End If
             Next w
 
-            tempvar8 = 0
+            iLeaderValue = 0
             For w = 1 To 12
-                If mStats(1, w).Assists > tempvar8 Then
-                    tempvar8 = mStats(1, w).Assists
+                If mStats(1, w).Assists > iLeaderValue Then
+                    iLeaderValue = mStats(1, w).Assists
                     a = w
                 End If
             Next w
 
-            tempvar8 = 0
+            iLeaderValue = 0
             For w = 1 To 12
-                If mStats(1, w).ORebs + mStats(1, w).DRebs > tempvar8 Then
-                    tempvar8 = mStats(1, w).ORebs + mStats(1, w).DRebs
+                If mStats(1, w).ORebs + mStats(1, w).DRebs > iLeaderValue Then
+                    iLeaderValue = mStats(1, w).ORebs + mStats(1, w).DRebs
                     r = w
                 End If
             Next w
 
 
             'update schedule item if regular season/preseason game
-            tempvar9 = ScheduleList.Item((League.GameDate)).Count()
+            iGamesToday = ScheduleList.Item((League.GameDate)).Count()
             ' ScheduleList is keyed by game date and its games are indexed from 1.
-            For w = 1 To tempvar9
+            For w = 1 To iGamesToday
 
                 ' An entry matches on exact home/visitor IDs. Failing that, when the home team's
                 ' ID is above 32, the first entry with Home above 500 takes the result.
@@ -295,68 +295,68 @@ Partial Public Class gamescreen
                         ' date uses the preseason formula.
                         If League.GameDate < 19 * 7 Then
                             'pre-season
-                            tempvar10 = CType((mTeam(0).CityFans), Double)
-                            tempvar10 = tempvar10 + RandomRange(0, 20) - 10
+                            dAttendancePct = CType((mTeam(0).CityFans), Double)
+                            dAttendancePct = dAttendancePct + RandomRange(0, 20) - 10
                         Else
                             'regular season
                             'new code (with win%)
-                            If TeamList.Item(mTeam(0).TeamID).WinPct >= 700 Then tempvar10 = (mTeam(0).CityFans * 1.2) : GoTo LeWinCalced
+                            If TeamList.Item(mTeam(0).TeamID).WinPct >= 700 Then dAttendancePct = (mTeam(0).CityFans * 1.2) : GoTo LeWinCalced
                             ' WinPct is in thousandths (600 = .600). The first band the home team
                             ' meets scales CityFans, from 1.2 at 700 and up down to 0.4 below 200.
-                            If TeamList.Item(mTeam(0).TeamID).WinPct >= 650 Then tempvar10 = (mTeam(0).CityFans * 1.15) : GoTo LeWinCalced
-                            If TeamList.Item(mTeam(0).TeamID).WinPct >= 600 Then tempvar10 = (mTeam(0).CityFans * 1.1) : GoTo LeWinCalced
-                            If TeamList.Item(mTeam(0).TeamID).WinPct >= 550 Then tempvar10 = (mTeam(0).CityFans * 1.05) : GoTo LeWinCalced
-                            If TeamList.Item(mTeam(0).TeamID).WinPct >= 450 Then tempvar10 = (mTeam(0).CityFans * 1) : GoTo LeWinCalced
-                            If TeamList.Item(mTeam(0).TeamID).WinPct >= 400 Then tempvar10 = (mTeam(0).CityFans * 0.9) : GoTo LeWinCalced
-                            If TeamList.Item(mTeam(0).TeamID).WinPct >= 350 Then tempvar10 = (mTeam(0).CityFans * 0.8) : GoTo LeWinCalced
-                            If TeamList.Item(mTeam(0).TeamID).WinPct >= 300 Then tempvar10 = (mTeam(0).CityFans * 0.7) : GoTo LeWinCalced
-                            If TeamList.Item(mTeam(0).TeamID).WinPct >= 250 Then tempvar10 = (mTeam(0).CityFans * 0.6) : GoTo LeWinCalced
-                            If TeamList.Item(mTeam(0).TeamID).WinPct >= 200 Then tempvar10 = (mTeam(0).CityFans * 0.5) : GoTo LeWinCalced
-                            tempvar10 = (mTeam(0).CityFans * 0.4)
+                            If TeamList.Item(mTeam(0).TeamID).WinPct >= 650 Then dAttendancePct = (mTeam(0).CityFans * 1.15) : GoTo LeWinCalced
+                            If TeamList.Item(mTeam(0).TeamID).WinPct >= 600 Then dAttendancePct = (mTeam(0).CityFans * 1.1) : GoTo LeWinCalced
+                            If TeamList.Item(mTeam(0).TeamID).WinPct >= 550 Then dAttendancePct = (mTeam(0).CityFans * 1.05) : GoTo LeWinCalced
+                            If TeamList.Item(mTeam(0).TeamID).WinPct >= 450 Then dAttendancePct = (mTeam(0).CityFans * 1) : GoTo LeWinCalced
+                            If TeamList.Item(mTeam(0).TeamID).WinPct >= 400 Then dAttendancePct = (mTeam(0).CityFans * 0.9) : GoTo LeWinCalced
+                            If TeamList.Item(mTeam(0).TeamID).WinPct >= 350 Then dAttendancePct = (mTeam(0).CityFans * 0.8) : GoTo LeWinCalced
+                            If TeamList.Item(mTeam(0).TeamID).WinPct >= 300 Then dAttendancePct = (mTeam(0).CityFans * 0.7) : GoTo LeWinCalced
+                            If TeamList.Item(mTeam(0).TeamID).WinPct >= 250 Then dAttendancePct = (mTeam(0).CityFans * 0.6) : GoTo LeWinCalced
+                            If TeamList.Item(mTeam(0).TeamID).WinPct >= 200 Then dAttendancePct = (mTeam(0).CityFans * 0.5) : GoTo LeWinCalced
+                            dAttendancePct = (mTeam(0).CityFans * 0.4)
 ' Opponent draw adds (WinPct/1000 + 0.1)*10. A .500 visitor adds 6, so a home side at CityFans 50
 ' with WinPct 600 reaches 55 + 6 = 61 before promotions and noise.
 LeWinCalced:
                             'opponent win%
-                            tempvar10 += (TeamList.Item(mTeam(1).TeamID).WinPct / 1000 + 0.1) * 10
+                            dAttendancePct += (TeamList.Item(mTeam(1).TeamID).WinPct / 1000 + 0.1) * 10
                         End If
 
                         'increase in attendance for last 2 weeks of season
-                        If League.GameDate > 42 * 7 + 4 Then tempvar10 += 10
+                        If League.GameDate > 42 * 7 + 4 Then dAttendancePct += 10
                         'add in promotion modifiers
                         If (ScheduleList.Item((League.GameDate)).Item(w).Promotion) = 1 Then        'opening night
                             ' Promotion codes 1 to 7 add a fixed bonus; any other value adds
                             ' nothing.
-                            tempvar10 += 40
+                            dAttendancePct += 40
                         ElseIf (ScheduleList.Item((League.GameDate)).Item(w).Promotion) = 2 Then    'bobble head
-                            tempvar10 += 10
+                            dAttendancePct += 10
                         ElseIf (ScheduleList.Item((League.GameDate)).Item(w).Promotion) = 3 Then    'concert
-                            tempvar10 += 15
+                            dAttendancePct += 15
                         ElseIf (ScheduleList.Item((League.GameDate)).Item(w).Promotion) = 4 Then    'free shirt/hat
-                            tempvar10 += 20
+                            dAttendancePct += 20
                         ElseIf (ScheduleList.Item((League.GameDate)).Item(w).Promotion) = 5 Then    'marine recruitment
-                            tempvar10 += 25
+                            dAttendancePct += 25
                         ElseIf (ScheduleList.Item((League.GameDate)).Item(w).Promotion) = 6 Then    'outdoor game
-                            tempvar10 += 30
+                            dAttendancePct += 30
                         ElseIf (ScheduleList.Item((League.GameDate)).Item(w).Promotion) = 7 Then    'sell-out
-                            tempvar10 += 50
+                            dAttendancePct += 50
                         End If
 
                         'add inconsistency (lucky numbers like 13s)
-                        tempvar10 = tempvar10 + RandomRange(0, 10) - 5
+                        dAttendancePct = dAttendancePct + RandomRange(0, 10) - 5
                         ' Capped at 100 because the value is used as a percentage of Capacity
                         ' below. There is no lower bound here.
-                        If tempvar10 > 100 Then tempvar10 = 100
+                        If dAttendancePct > 100 Then dAttendancePct = 100
 
                         'attendance (random base attendance)
-                        tempvar10 = CType(((Int((mTeam(0).CityFans * 0.8))) + (Int((100 - Int((mTeam(0).CityFans * 0.8))) * (tempvar10 / 100)))), Double)
+                        dAttendancePct = CType(((Int((mTeam(0).CityFans * 0.8))) + (Int((100 - Int((mTeam(0).CityFans * 0.8))) * (dAttendancePct / 100)))), Double)
                     Else
                         'eliminations basically full house every time
-                        tempvar10 = 100
+                        dAttendancePct = 100
                     End If
 
                     ' Int truncates, so attendance never rounds up past the percentage of
                     ' Capacity.
-                    ScheduleList.Item((League.GameDate)).Item(w).Attendance = CType(Int((mTeam(0).Capacity * (tempvar10 / 100))), Integer)
+                    ScheduleList.Item((League.GameDate)).Item(w).Attendance = CType(Int((mTeam(0).Capacity * (dAttendancePct / 100))), Integer)
 
                     ScheduleList.Item((League.GameDate)).Item(w).POTG = POTGID
                     ScheduleList.Item((League.GameDate)).Item(w).VisitorHighPointsPlayer = mPlayers(1, p).PlayerID
@@ -1014,13 +1014,13 @@ LeWinCalced:
                         ' Round by date for IDs 32 or less: up to day 310 is round 1, 311 to 324
                         ' round 2, 325 to 338 round 3, later round 4.
                         If League.GameDate <= 44 * 7 + 2 Then
-                            tempvar11 = 1
+                            iPlayoffRound = 1
                         ElseIf League.GameDate > 44 * 7 + 2 And League.GameDate <= 46 * 7 + 2 Then
-                            tempvar11 = 2
+                            iPlayoffRound = 2
                         ElseIf League.GameDate > 46 * 7 + 2 And League.GameDate <= 48 * 7 + 2 Then
-                            tempvar11 = 3
+                            iPlayoffRound = 3
                         ElseIf League.GameDate > 48 * 7 + 2 Then
-                            tempvar11 = 4
+                            iPlayoffRound = 4
                         End If
 
                     ElseIf mTeam(0).TeamID <= 64 Then
@@ -1028,59 +1028,59 @@ LeWinCalced:
                         ' For IDs 33 to 64: up to day 306 is round 1, 307 and 308 round 2, later
                         ' round 3.
                         If League.GameDate <= 43 * 7 + 5 Then
-                            tempvar11 = 1
+                            iPlayoffRound = 1
                         ElseIf League.GameDate <= 44 * 7 Then
-                            tempvar11 = 2
+                            iPlayoffRound = 2
                         ElseIf League.GameDate > 44 * 7 Then
-                            tempvar11 = 3
+                            iPlayoffRound = 3
                         End If
                     Else
                         ' For higher IDs: up to day 339 is round 1, later round 2.
                         If League.GameDate <= 48 * 7 + 3 Then
-                            tempvar11 = 1
+                            iPlayoffRound = 1
                         ElseIf League.GameDate > 48 * 7 + 3 Then
-                            tempvar11 = 2
+                            iPlayoffRound = 2
                         End If
                     End If
 
                     ' New code for offseason DHP, trying to implement it more fairly thronghout the codebase
                     ' to make use of the PlayoffSeed variable without changing too many things
-                    tempvar12 = mTeam(0).TeamID
+                    iHomeID = mTeam(0).TeamID
                     ' Either side can be champion, so both the home ID and the visitor ID are
                     ' checked against the title win count below.
                     Dim otherTeam = mTeam(1).TeamID
 
-                    If tempvar12 <= League.NumTeams Then
+                    If iHomeID <= League.NumTeams Then
                         ' The playoff format string decides which round is the final: "7-7" is
                         ' round 2, "7-7-7" round 3 and "7-7-7-7" round 4.
                         If League.GetPlayoffType() = "7-7" Then
                             'only second round is important
-                            If tempvar11 = 2 Then
-                                If TeamList.Item(tempvar12).PlayoffWins = 4 Then
+                            If iPlayoffRound = 2 Then
+                                If TeamList.Item(iHomeID).PlayoffWins = 4 Then
                                     'is champion
-                                    TeamList.Item(tempvar12).TeamChampionships = TeamList.Item(tempvar12).TeamChampionships + 1
+                                    TeamList.Item(iHomeID).TeamChampionships = TeamList.Item(iHomeID).TeamChampionships + 1
                                     ' Title doubles TeamFansPct, capped at 100. For example, 45
                                     ' becomes 90 and 60 becomes 100.
-                                    TeamList.Item(tempvar12).TeamFansPct = TeamList.Item(tempvar12).TeamFansPct * 2
-                                    If TeamList.Item(tempvar12).TeamFansPct > 100 Then TeamList.Item(tempvar12).TeamFansPct = 100
-                                    If tempvar12 <= 32 Then
-                                        NonPlayerList.Item(TeamList.Item(tempvar12).GetCoachID(1)).SetTitles(NonPlayerList.Item(TeamList.Item(tempvar12).GetCoachID(1)).GetTitles(1) + 1, 1)
-                                    ElseIf tempvar12 <= 64 Then
-                                        NonPlayerList.Item(TeamList.Item(tempvar12).GetCoachID(1)).SetTitles(NonPlayerList.Item(TeamList.Item(tempvar12).GetCoachID(1)).GetTitles(2) + 1, 2)
+                                    TeamList.Item(iHomeID).TeamFansPct = TeamList.Item(iHomeID).TeamFansPct * 2
+                                    If TeamList.Item(iHomeID).TeamFansPct > 100 Then TeamList.Item(iHomeID).TeamFansPct = 100
+                                    If iHomeID <= 32 Then
+                                        NonPlayerList.Item(TeamList.Item(iHomeID).GetCoachID(1)).SetTitles(NonPlayerList.Item(TeamList.Item(iHomeID).GetCoachID(1)).GetTitles(1) + 1, 1)
+                                    ElseIf iHomeID <= 64 Then
+                                        NonPlayerList.Item(TeamList.Item(iHomeID).GetCoachID(1)).SetTitles(NonPlayerList.Item(TeamList.Item(iHomeID).GetCoachID(1)).GetTitles(2) + 1, 2)
                                     Else
-                                        NonPlayerList.Item(TeamList.Item(tempvar12).GetCoachID(1)).SetTitles(NonPlayerList.Item(TeamList.Item(tempvar12).GetCoachID(1)).GetTitles(3) + 1, 3)
+                                        NonPlayerList.Item(TeamList.Item(iHomeID).GetCoachID(1)).SetTitles(NonPlayerList.Item(TeamList.Item(iHomeID).GetCoachID(1)).GetTitles(3) + 1, 3)
                                     End If
 
                                     'and champion's players too
-                                    For i = 1 To TeamList.Item(tempvar12).NumPlayers
+                                    For i = 1 To TeamList.Item(iHomeID).NumPlayers
                                         ' Every player currently on the roster is credited,
                                         ' counted 1 to NumPlayers through GetCurrentPlayers.
-                                        PlayerList.Item(TeamList.Item(tempvar12).GetCurrentPlayers(i)).TitlesWon = PlayerList.Item(TeamList.Item(tempvar12).GetCurrentPlayers(i)).TitlesWon + 1
+                                        PlayerList.Item(TeamList.Item(iHomeID).GetCurrentPlayers(i)).TitlesWon = PlayerList.Item(TeamList.Item(iHomeID).GetCurrentPlayers(i)).TitlesWon + 1
                                     Next i
-                                    NonPlayerList.Item(TeamList.Item(tempvar12).GMID).GMTitles = NonPlayerList.Item(TeamList.Item(tempvar12).GMID).GMTitles + 1
+                                    NonPlayerList.Item(TeamList.Item(iHomeID).GMID).GMTitles = NonPlayerList.Item(TeamList.Item(iHomeID).GMID).GMTitles + 1
 
                                     'oops, do the same for the runner-up and re-init next round seeds
-                                    UpdateDB(tempvar12, otherTeam)
+                                    UpdateDB(iHomeID, otherTeam)
 
                                 ElseIf TeamList.Item(otherTeam).PlayoffWins = 4 Then
                                     TeamList.Item(otherTeam).TeamChampionships = TeamList.Item(otherTeam).TeamChampionships + 1
@@ -1099,32 +1099,32 @@ LeWinCalced:
                                     Next i
                                     NonPlayerList.Item(TeamList.Item(otherTeam).GMID).GMTitles = NonPlayerList.Item(TeamList.Item(otherTeam).GMID).GMTitles + 1
 
-                                    UpdateDB(otherTeam, tempvar12) 'swap so if 16 wins it's the loser that is updated like 'division winner'
+                                    UpdateDB(otherTeam, iHomeID) 'swap so if 16 wins it's the loser that is updated like 'division winner'
                                 End If
                             End If
                         ElseIf League.GetPlayoffType() = "7-7-7" Then
                             'only third round is important
-                            If tempvar11 = 3 Then
-                                If TeamList.Item(tempvar12).PlayoffWins = 4 Then
+                            If iPlayoffRound = 3 Then
+                                If TeamList.Item(iHomeID).PlayoffWins = 4 Then
                                     'is champion
-                                    TeamList.Item(tempvar12).TeamChampionships = TeamList.Item(tempvar12).TeamChampionships + 1
-                                    TeamList.Item(tempvar12).TeamFansPct = TeamList.Item(tempvar12).TeamFansPct * 2
-                                    If TeamList.Item(tempvar12).TeamFansPct > 100 Then TeamList.Item(tempvar12).TeamFansPct = 100
-                                    If tempvar12 <= 32 Then
-                                        NonPlayerList.Item(TeamList.Item(tempvar12).GetCoachID(1)).SetTitles(NonPlayerList.Item(TeamList.Item(tempvar12).GetCoachID(1)).GetTitles(1) + 1, 1)
-                                    ElseIf tempvar12 <= 64 Then
-                                        NonPlayerList.Item(TeamList.Item(tempvar12).GetCoachID(1)).SetTitles(NonPlayerList.Item(TeamList.Item(tempvar12).GetCoachID(1)).GetTitles(2) + 1, 2)
+                                    TeamList.Item(iHomeID).TeamChampionships = TeamList.Item(iHomeID).TeamChampionships + 1
+                                    TeamList.Item(iHomeID).TeamFansPct = TeamList.Item(iHomeID).TeamFansPct * 2
+                                    If TeamList.Item(iHomeID).TeamFansPct > 100 Then TeamList.Item(iHomeID).TeamFansPct = 100
+                                    If iHomeID <= 32 Then
+                                        NonPlayerList.Item(TeamList.Item(iHomeID).GetCoachID(1)).SetTitles(NonPlayerList.Item(TeamList.Item(iHomeID).GetCoachID(1)).GetTitles(1) + 1, 1)
+                                    ElseIf iHomeID <= 64 Then
+                                        NonPlayerList.Item(TeamList.Item(iHomeID).GetCoachID(1)).SetTitles(NonPlayerList.Item(TeamList.Item(iHomeID).GetCoachID(1)).GetTitles(2) + 1, 2)
                                     Else
-                                        NonPlayerList.Item(TeamList.Item(tempvar12).GetCoachID(1)).SetTitles(NonPlayerList.Item(TeamList.Item(tempvar12).GetCoachID(1)).GetTitles(3) + 1, 3)
+                                        NonPlayerList.Item(TeamList.Item(iHomeID).GetCoachID(1)).SetTitles(NonPlayerList.Item(TeamList.Item(iHomeID).GetCoachID(1)).GetTitles(3) + 1, 3)
                                     End If
 
-                                    Dim numPlayersOnChampTeam = TeamList.Item(tempvar12).NumPlayers
+                                    Dim numPlayersOnChampTeam = TeamList.Item(iHomeID).NumPlayers
                                     For i = 1 To numPlayersOnChampTeam
-                                        PlayerList.Item(TeamList.Item(tempvar12).GetCurrentPlayers(i)).TitlesWon = PlayerList.Item(TeamList.Item(tempvar12).GetCurrentPlayers(i)).TitlesWon + 1
+                                        PlayerList.Item(TeamList.Item(iHomeID).GetCurrentPlayers(i)).TitlesWon = PlayerList.Item(TeamList.Item(iHomeID).GetCurrentPlayers(i)).TitlesWon + 1
                                     Next i
-                                    NonPlayerList.Item(TeamList.Item(tempvar12).GMID).GMTitles = NonPlayerList.Item(TeamList.Item(tempvar12).GMID).GMTitles + 1
+                                    NonPlayerList.Item(TeamList.Item(iHomeID).GMID).GMTitles = NonPlayerList.Item(TeamList.Item(iHomeID).GMID).GMTitles + 1
 
-                                    UpdateDB(tempvar12, otherTeam)
+                                    UpdateDB(iHomeID, otherTeam)
 
                                 ElseIf TeamList.Item(otherTeam).PlayoffWins = 4 Then
                                     TeamList.Item(otherTeam).TeamChampionships = TeamList.Item(otherTeam).TeamChampionships + 1
@@ -1143,33 +1143,33 @@ LeWinCalced:
                                     Next i
                                     NonPlayerList.Item(TeamList.Item(otherTeam).GMID).GMTitles = NonPlayerList.Item(TeamList.Item(otherTeam).GMID).GMTitles + 1
 
-                                    UpdateDB(otherTeam, tempvar12)
+                                    UpdateDB(otherTeam, iHomeID)
 
                                 End If
                             End If
                         ElseIf League.GetPlayoffType() = "7-7-7-7" Then
                             'fourth roudn only
-                            If tempvar11 = 4 Then
-                                If TeamList.Item(tempvar12).PlayoffWins = 4 Then
+                            If iPlayoffRound = 4 Then
+                                If TeamList.Item(iHomeID).PlayoffWins = 4 Then
                                     'is champion
-                                    TeamList.Item(tempvar12).TeamChampionships = TeamList.Item(tempvar12).TeamChampionships + 1
-                                    TeamList.Item(tempvar12).TeamFansPct = TeamList.Item(tempvar12).TeamFansPct * 2
-                                    If TeamList.Item(tempvar12).TeamFansPct > 100 Then TeamList.Item(tempvar12).TeamFansPct = 100
-                                    If tempvar12 <= 32 Then
-                                        NonPlayerList.Item(TeamList.Item(tempvar12).GetCoachID(1)).SetTitles(NonPlayerList.Item(TeamList.Item(tempvar12).GetCoachID(1)).GetTitles(1) + 1, 1)
-                                    ElseIf tempvar12 <= 64 Then
-                                        NonPlayerList.Item(TeamList.Item(tempvar12).GetCoachID(1)).SetTitles(NonPlayerList.Item(TeamList.Item(tempvar12).GetCoachID(1)).GetTitles(2) + 1, 2)
+                                    TeamList.Item(iHomeID).TeamChampionships = TeamList.Item(iHomeID).TeamChampionships + 1
+                                    TeamList.Item(iHomeID).TeamFansPct = TeamList.Item(iHomeID).TeamFansPct * 2
+                                    If TeamList.Item(iHomeID).TeamFansPct > 100 Then TeamList.Item(iHomeID).TeamFansPct = 100
+                                    If iHomeID <= 32 Then
+                                        NonPlayerList.Item(TeamList.Item(iHomeID).GetCoachID(1)).SetTitles(NonPlayerList.Item(TeamList.Item(iHomeID).GetCoachID(1)).GetTitles(1) + 1, 1)
+                                    ElseIf iHomeID <= 64 Then
+                                        NonPlayerList.Item(TeamList.Item(iHomeID).GetCoachID(1)).SetTitles(NonPlayerList.Item(TeamList.Item(iHomeID).GetCoachID(1)).GetTitles(2) + 1, 2)
                                     Else
-                                        NonPlayerList.Item(TeamList.Item(tempvar12).GetCoachID(1)).SetTitles(NonPlayerList.Item(TeamList.Item(tempvar12).GetCoachID(1)).GetTitles(3) + 1, 3)
+                                        NonPlayerList.Item(TeamList.Item(iHomeID).GetCoachID(1)).SetTitles(NonPlayerList.Item(TeamList.Item(iHomeID).GetCoachID(1)).GetTitles(3) + 1, 3)
                                     End If
 
-                                    Dim numPlayersOnChampTeam = TeamList.Item(tempvar12).NumPlayers
+                                    Dim numPlayersOnChampTeam = TeamList.Item(iHomeID).NumPlayers
                                     For i = 1 To numPlayersOnChampTeam
-                                        PlayerList.Item(TeamList.Item(tempvar12).GetCurrentPlayers(i)).TitlesWon = PlayerList.Item(TeamList.Item(tempvar12).GetCurrentPlayers(i)).TitlesWon + 1
+                                        PlayerList.Item(TeamList.Item(iHomeID).GetCurrentPlayers(i)).TitlesWon = PlayerList.Item(TeamList.Item(iHomeID).GetCurrentPlayers(i)).TitlesWon + 1
                                     Next i
-                                    NonPlayerList.Item(TeamList.Item(tempvar12).GMID).GMTitles = NonPlayerList.Item(TeamList.Item(tempvar12).GMID).GMTitles + 1
+                                    NonPlayerList.Item(TeamList.Item(iHomeID).GMID).GMTitles = NonPlayerList.Item(TeamList.Item(iHomeID).GMID).GMTitles + 1
 
-                                    UpdateDB(tempvar12, otherTeam)
+                                    UpdateDB(iHomeID, otherTeam)
 
                                 ElseIf TeamList.Item(otherTeam).PlayoffWins = 4 Then
                                     TeamList.Item(otherTeam).TeamChampionships = TeamList.Item(otherTeam).TeamChampionships + 1
@@ -1189,30 +1189,30 @@ LeWinCalced:
                                     Next i
                                     NonPlayerList.Item(TeamList.Item(otherTeam).GMID).GMTitles = NonPlayerList.Item(TeamList.Item(otherTeam).GMID).GMTitles + 1
 
-                                    UpdateDB(otherTeam, tempvar12)
+                                    UpdateDB(otherTeam, iHomeID)
 
                                 End If
                             End If
                         End If
 
-                    ElseIf tempvar12 <= 64 Then
+                    ElseIf iHomeID <= 64 Then
                         ' For IDs 33 to 64, round 3 decides the title and two wins clinch it. The
                         ' team fan percentage is left unchanged.
-                        If tempvar11 = 3 Then
-                            If TeamList.Item(tempvar12).PlayoffWins = 2 Then
+                        If iPlayoffRound = 3 Then
+                            If TeamList.Item(iHomeID).PlayoffWins = 2 Then
                                 'is champion
-                                TeamList.Item(tempvar12).TeamChampionships = TeamList.Item(tempvar12).TeamChampionships + 1
-                                NonPlayerList.Item(TeamList.Item(tempvar12).GetCoachID(1)).SetTitles(NonPlayerList.Item(TeamList.Item(tempvar12).GetCoachID(1)).GetTitles(2) + 1, 2)
+                                TeamList.Item(iHomeID).TeamChampionships = TeamList.Item(iHomeID).TeamChampionships + 1
+                                NonPlayerList.Item(TeamList.Item(iHomeID).GetCoachID(1)).SetTitles(NonPlayerList.Item(TeamList.Item(iHomeID).GetCoachID(1)).GetTitles(2) + 1, 2)
 
                                 'and champion's players too
                                 'OOPS, no fans for UCL yet
-                                For i = 1 To TeamList.Item(tempvar12).NumPlayers
-                                    PlayerList.Item(TeamList.Item(tempvar12).GetCurrentPlayers(i)).TitlesWon = PlayerList.Item(TeamList.Item(tempvar12).GetCurrentPlayers(i)).TitlesWon + 1
+                                For i = 1 To TeamList.Item(iHomeID).NumPlayers
+                                    PlayerList.Item(TeamList.Item(iHomeID).GetCurrentPlayers(i)).TitlesWon = PlayerList.Item(TeamList.Item(iHomeID).GetCurrentPlayers(i)).TitlesWon + 1
                                 Next i
-                                NonPlayerList.Item(TeamList.Item(tempvar12).GMID).GMTitles = NonPlayerList.Item(TeamList.Item(tempvar12).GMID).GMTitles + 1
+                                NonPlayerList.Item(TeamList.Item(iHomeID).GMID).GMTitles = NonPlayerList.Item(TeamList.Item(iHomeID).GMID).GMTitles + 1
 
                                 'oops, do the same for the runner-up and re-init next round seeds
-                                UpdateDB(tempvar12, otherTeam)
+                                UpdateDB(iHomeID, otherTeam)
 
                             ElseIf TeamList.Item(otherTeam).PlayoffWins = 2 Then
                                 TeamList.Item(otherTeam).TeamChampionships = TeamList.Item(otherTeam).TeamChampionships + 1
@@ -1222,27 +1222,27 @@ LeWinCalced:
                                 Next i
                                 NonPlayerList.Item(TeamList.Item(otherTeam).GMID).GMTitles = NonPlayerList.Item(TeamList.Item(otherTeam).GMID).GMTitles + 1
 
-                                UpdateDB(otherTeam, tempvar12) 'swap so correct team gets updated as 'division winners' which actually happen to be team1
+                                UpdateDB(otherTeam, iHomeID) 'swap so correct team gets updated as 'division winners' which actually happen to be team1
                             End If
                         End If
                     Else
                         ' For IDs above 64, round 2 decides the title and three wins clinch it.
                         ' The coach title goes to slot 3.
-                        If tempvar11 = 2 Then
-                            If TeamList.Item(tempvar12).PlayoffWins = 3 Then
+                        If iPlayoffRound = 2 Then
+                            If TeamList.Item(iHomeID).PlayoffWins = 3 Then
                                 'is champion
-                                TeamList.Item(tempvar12).TeamChampionships = TeamList.Item(tempvar12).TeamChampionships + 1
-                                NonPlayerList.Item(TeamList.Item(tempvar12).GetCoachID(1)).SetTitles(NonPlayerList.Item(TeamList.Item(tempvar12).GetCoachID(1)).GetTitles(3) + 1, 3)
+                                TeamList.Item(iHomeID).TeamChampionships = TeamList.Item(iHomeID).TeamChampionships + 1
+                                NonPlayerList.Item(TeamList.Item(iHomeID).GetCoachID(1)).SetTitles(NonPlayerList.Item(TeamList.Item(iHomeID).GetCoachID(1)).GetTitles(3) + 1, 3)
 
                                 'and champion's players too
                                 'OOPS, no fans for CIBA yet
-                                For i = 1 To TeamList.Item(tempvar12).NumPlayers
-                                    PlayerList.Item(TeamList.Item(tempvar12).GetCurrentPlayers(i)).TitlesWon = PlayerList.Item(TeamList.Item(tempvar12).GetCurrentPlayers(i)).TitlesWon + 1
+                                For i = 1 To TeamList.Item(iHomeID).NumPlayers
+                                    PlayerList.Item(TeamList.Item(iHomeID).GetCurrentPlayers(i)).TitlesWon = PlayerList.Item(TeamList.Item(iHomeID).GetCurrentPlayers(i)).TitlesWon + 1
                                 Next i
-                                NonPlayerList.Item(TeamList.Item(tempvar12).GMID).GMTitles = NonPlayerList.Item(TeamList.Item(tempvar12).GMID).GMTitles + 1
+                                NonPlayerList.Item(TeamList.Item(iHomeID).GMID).GMTitles = NonPlayerList.Item(TeamList.Item(iHomeID).GMID).GMTitles + 1
 
                                 ' oops, do the same for the runner-up and re-init next round seeds
-                                UpdateDB(tempvar12, otherTeam)
+                                UpdateDB(iHomeID, otherTeam)
 
                             ElseIf TeamList.Item(otherTeam).PlayoffWins = 3 Then
                                 TeamList.Item(otherTeam).TeamChampionships = TeamList.Item(otherTeam).TeamChampionships + 1
@@ -1252,7 +1252,7 @@ LeWinCalced:
                                 Next i
                                 NonPlayerList.Item(TeamList.Item(otherTeam).GMID).GMTitles = NonPlayerList.Item(TeamList.Item(otherTeam).GMID).GMTitles + 1
 
-                                UpdateDB(otherTeam, tempvar12) 'swap so correct team gets updated as 'division winners' which actually happen to be team1
+                                UpdateDB(otherTeam, iHomeID) 'swap so correct team gets updated as 'division winners' which actually happen to be team1
                             End If
                         End If
                     End If
