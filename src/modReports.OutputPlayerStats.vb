@@ -19,20 +19,20 @@ Partial Module modReports
         Dim FGLocAPct(6) As String
         Dim FGLocMPct(6) As String
 
-        Dim ORB_TeamMinutes As Integer
-        Dim MIN_OppFGA_OppTO_LastST_ASTTOLast_Value As Double
+        Dim iTeamMinutes As Integer
+        Dim dPossessions As Double
 
         Dim EFG_Pct As String
         Dim TS_Pct As String
-        Dim EOS_PG_StarPoint_Ratio As String
-        Dim MID_MIN_TM_A_MINUS_TM_FGM As String
-        Dim MIN_TO_Value As String
-        Dim MIN_ORB_ReboundChances As String
-        Dim MIN_DRB_ReboundChances As String
-        Dim MIN_ORB_DRB_ReboundChances As String
-        Dim MIN_STL_Value_TmPoss As String
-        Dim MIN_BLK_Value_Lg As String
-        Dim MIN_TmFGA_FTA_TOV As String
+        Dim sPER As String
+        Dim sASTPct As String
+        Dim sTOPct As String
+        Dim sORBPct As String
+        Dim sDRBPct As String
+        Dim sTRBPct As String
+        Dim sSTLPct As String
+        Dim sBLKPct As String
+        Dim sUSGPct As String
         Dim BASIC_TO_AST As Double
 
         Dim OnFloor As Double
@@ -252,12 +252,12 @@ Partial Module modReports
         tmpString.Append("<thead><tr><th>POS</th><th>PLAYER</th><th>ON</th><th>OFF</th><th>NET</th><th>PER</th><th>TS%</th><th>EFG%</th><th>ORB%</th><th>DRB%</th><th>TRB%</th><th>AST%</th><th>STL%</th><th>BLK%</th><th>TO%</th><th>A/TO</th><th>USG%</th></tr></thead>")
         tmpString.Append("<tbody>")
         With TeamStatsList.Item(iTeam)
-            MIN_OppFGA_OppTO_LastST_ASTTOLast_Value = 0
+            dPossessions = 0
             If .TeamG > 0 Then
                 ' Estimated possessions over the season: team and opponent each get FGA + 0.4*FTA
                 ' - 1.07*(ORB share)*(missed FG) + TOV, and the two are averaged. It stays 0 when
                 ' the team has no games, and it is the denominator for STL% below.
-                MIN_OppFGA_OppTO_LastST_ASTTOLast_Value = 0.5 * (.OpponentFGA + 0.4 * .OpponentFTA - 1.07 * (.OpponentOffRebounds / (.OpponentOffRebounds + .TeamDefRebounds)) * (.OpponentFGA - .OpponentFGM) + .OpponentTurnovers + (.TeamFGA + 0.4 * .TeamFTA - 1.07 * (.TeamOffRebounds / (.TeamOffRebounds + .OpponentDefRebounds)) * (.TeamFGA - .TeamFGM) + .TeamTurnovers))
+                dPossessions = 0.5 * (.OpponentFGA + 0.4 * .OpponentFTA - 1.07 * (.OpponentOffRebounds / (.OpponentOffRebounds + .TeamDefRebounds)) * (.OpponentFGA - .OpponentFGM) + .OpponentTurnovers + (.TeamFGA + 0.4 * .TeamFTA - 1.07 * (.TeamOffRebounds / (.TeamOffRebounds + .OpponentDefRebounds)) * (.TeamFGA - .TeamFGM) + .TeamTurnovers))
             End If
         End With
         For i = 1 To tmpNumPlayers
@@ -284,9 +284,9 @@ Partial Module modReports
                     End If
                     If .G > 0 Then
                         ' Team minutes are games times 240 (48 minutes for each of 5 players), so
-                        ' ORB_TeamMinutes / 5 is the team's game time. For example, 10 games gives
+                        ' iTeamMinutes / 5 is the team's game time. For example, 10 games gives
                         ' 2400, and 2400 / 5 = 480.
-                        ORB_TeamMinutes = TeamStatsList.Item(iTeam).TeamG * 240
+                        iTeamMinutes = TeamStatsList.Item(iTeam).TeamG * 240
                         ' EFG% counts a made three as 1.5 field goals, and TS% uses 0.44 per free
                         ' throw attempt. For example, 5 FGM, 2 3PM and 10 FGA give EFG .600. For
                         ' TS, 20 points, 10 FGA and 5 FTA give 20/(2*12.2) = .820.
@@ -307,14 +307,14 @@ Partial Module modReports
                             ' player's numbers into a share of what happened while he was on the
                             ' floor. For example, 480 team minutes and 240 played doubles his
                             ' share.
-                            MID_MIN_TM_A_MINUS_TM_FGM = Format(100 * .Assists / ((((.Minutes / (ORB_TeamMinutes / 5)) * (TeamStatsList.Item(iTeam).TeamFGM)) - .FGM)), "0.0")
-                            MIN_STL_Value_TmPoss = Format(100 * (.Steals * ((ORB_TeamMinutes / 5))) / (.Minutes * MIN_OppFGA_OppTO_LastST_ASTTOLast_Value), "0.0")
-                            MIN_BLK_Value_Lg = Format(100 * (.Blocks * (ORB_TeamMinutes / 5)) / (.Minutes * (TeamStatsList.Item(iTeam).OpponentFGA - TeamStatsList.Item(iTeam).OpponentFG3PA)), "0.0")
-                            MIN_TO_Value = Format((100 * .Turnovers) / (.FGA + (0.44 * .FTA) + .Turnovers), "0.0")
-                            MIN_ORB_ReboundChances = Format(100 * (.ORebs * (ORB_TeamMinutes / 5)) / (.Minutes * (TeamStatsList.Item(iTeam).TeamOffRebounds + TeamStatsList.Item(iTeam).OpponentDefRebounds)), "0.0")
-                            MIN_DRB_ReboundChances = Format(100 * (.DRebs * (ORB_TeamMinutes / 5)) / (.Minutes * (TeamStatsList.Item(iTeam).TeamDefRebounds + TeamStatsList.Item(iTeam).OpponentOffRebounds)), "0.0")
-                            MIN_ORB_DRB_ReboundChances = Format(100 * ((.ORebs + .DRebs) * (ORB_TeamMinutes / 5)) / (.Minutes * (TeamStatsList.Item(iTeam).TeamOffRebounds + TeamStatsList.Item(iTeam).TeamDefRebounds + TeamStatsList.Item(iTeam).OpponentOffRebounds + TeamStatsList.Item(iTeam).OpponentDefRebounds)), "0.0")
-                            MIN_TmFGA_FTA_TOV = Format(100 * ((.FGA + (0.44 * .FTA) + .Turnovers) * (ORB_TeamMinutes / 5)) / (.Minutes * (TeamStatsList.Item(iTeam).TeamFGA + (0.44 * TeamStatsList.Item(iTeam).TeamFTA) + TeamStatsList.Item(iTeam).TeamTurnovers)), "0.0")
+                            sASTPct = Format(100 * .Assists / ((((.Minutes / (iTeamMinutes / 5)) * (TeamStatsList.Item(iTeam).TeamFGM)) - .FGM)), "0.0")
+                            sSTLPct = Format(100 * (.Steals * ((iTeamMinutes / 5))) / (.Minutes * dPossessions), "0.0")
+                            sBLKPct = Format(100 * (.Blocks * (iTeamMinutes / 5)) / (.Minutes * (TeamStatsList.Item(iTeam).OpponentFGA - TeamStatsList.Item(iTeam).OpponentFG3PA)), "0.0")
+                            sTOPct = Format((100 * .Turnovers) / (.FGA + (0.44 * .FTA) + .Turnovers), "0.0")
+                            sORBPct = Format(100 * (.ORebs * (iTeamMinutes / 5)) / (.Minutes * (TeamStatsList.Item(iTeam).TeamOffRebounds + TeamStatsList.Item(iTeam).OpponentDefRebounds)), "0.0")
+                            sDRBPct = Format(100 * (.DRebs * (iTeamMinutes / 5)) / (.Minutes * (TeamStatsList.Item(iTeam).TeamDefRebounds + TeamStatsList.Item(iTeam).OpponentOffRebounds)), "0.0")
+                            sTRBPct = Format(100 * ((.ORebs + .DRebs) * (iTeamMinutes / 5)) / (.Minutes * (TeamStatsList.Item(iTeam).TeamOffRebounds + TeamStatsList.Item(iTeam).TeamDefRebounds + TeamStatsList.Item(iTeam).OpponentOffRebounds + TeamStatsList.Item(iTeam).OpponentDefRebounds)), "0.0")
+                            sUSGPct = Format(100 * ((.FGA + (0.44 * .FTA) + .Turnovers) * (iTeamMinutes / 5)) / (.Minutes * (TeamStatsList.Item(iTeam).TeamFGA + (0.44 * TeamStatsList.Item(iTeam).TeamFTA) + TeamStatsList.Item(iTeam).TeamTurnovers)), "0.0")
 
                             ' With no turnovers, A/TO falls back to assists per game. The value is
                             ' rounded to one decimal before CStr, so a whole number prints without
@@ -328,20 +328,20 @@ Partial Module modReports
                             ' game, and otherwise shows N/A. It is a weighted sum of counting
                             ' stats divided by minutes.
                             If .Minutes > 500 Or (.Minutes / .G) >= 6.1 Then
-                                EOS_PG_StarPoint_Ratio = Format(((((85.91 * .FGM) + (53.897 * .Steals) + (51.757 * .FG3PM) + 46.845 * .FTM + (39.19 * .Blocks) + (39.19 * .ORebs) + (14.707 * .DRebs) + (34.677 * .Assists)) - (17.174 * .Fouls) - (20.091 * (.FTA - .FTM)) - (39.19 * (.FGA - .FGM))) - (53.897 * .Turnovers)) * (1 / .Minutes), "0.0")
+                                sPER = Format(((((85.91 * .FGM) + (53.897 * .Steals) + (51.757 * .FG3PM) + 46.845 * .FTM + (39.19 * .Blocks) + (39.19 * .ORebs) + (14.707 * .DRebs) + (34.677 * .Assists)) - (17.174 * .Fouls) - (20.091 * (.FTA - .FTM)) - (39.19 * (.FGA - .FGM))) - (53.897 * .Turnovers)) * (1 / .Minutes), "0.0")
                             Else
-                                EOS_PG_StarPoint_Ratio = "N/A"
+                                sPER = "N/A"
                             End If
                         Else
-                            MID_MIN_TM_A_MINUS_TM_FGM = "0.0"
-                            MIN_STL_Value_TmPoss = "0.0"
-                            MIN_BLK_Value_Lg = "0.0"
-                            MIN_TO_Value = "0.0"
-                            MIN_ORB_ReboundChances = "0.0"
-                            MIN_DRB_ReboundChances = "0.0"
-                            MIN_ORB_DRB_ReboundChances = "0.0"
-                            EOS_PG_StarPoint_Ratio = "0.0"
-                            MIN_TmFGA_FTA_TOV = "0.0"
+                            sASTPct = "0.0"
+                            sSTLPct = "0.0"
+                            sBLKPct = "0.0"
+                            sTOPct = "0.0"
+                            sORBPct = "0.0"
+                            sDRBPct = "0.0"
+                            sTRBPct = "0.0"
+                            sPER = "0.0"
+                            sUSGPct = "0.0"
                             BASIC_TO_AST = CDbl("0.0")
                         End If
 
@@ -353,7 +353,7 @@ Partial Module modReports
                         OffFloor = .OffFloor / .G / (48 - (.Minutes / .G)) * 48
                         OnOff = OnFloor - OffFloor
 
-                        tmpString.Append("<tr><td data-sort=" & CStr(PlayerList.Item(CheckString(i)).Position) & ">" & ConvertPosition(PlayerList.Item(CheckString(i)).Position) & "</td><td><a href=" & PlayerList.Item(CheckString(i)).GetUniqueID & ".html>" & PlayerDesc & "</a></td><td>" & Format(OnFloor, "0.0") & "</td><td>" & Format(OffFloor, "0.0") & "</td><td>" & Format(OnOff, "0.0") & "</td><td>" & EOS_PG_StarPoint_Ratio & "</td><td>" & TS_Pct & "</td><td>" & EFG_Pct & "</td><td>" & MIN_ORB_ReboundChances & "</td><td>" & MIN_DRB_ReboundChances & "</td><td>" & MIN_ORB_DRB_ReboundChances & "</td><td>" & MID_MIN_TM_A_MINUS_TM_FGM & "</td><td>" & MIN_STL_Value_TmPoss & "</td><td>" & MIN_BLK_Value_Lg & "</td><td>" & MIN_TO_Value & "</td><td>" & CStr(BASIC_TO_AST) & "</td><td>" & MIN_TmFGA_FTA_TOV & "</td></tr>")
+                        tmpString.Append("<tr><td data-sort=" & CStr(PlayerList.Item(CheckString(i)).Position) & ">" & ConvertPosition(PlayerList.Item(CheckString(i)).Position) & "</td><td><a href=" & PlayerList.Item(CheckString(i)).GetUniqueID & ".html>" & PlayerDesc & "</a></td><td>" & Format(OnFloor, "0.0") & "</td><td>" & Format(OffFloor, "0.0") & "</td><td>" & Format(OnOff, "0.0") & "</td><td>" & sPER & "</td><td>" & TS_Pct & "</td><td>" & EFG_Pct & "</td><td>" & sORBPct & "</td><td>" & sDRBPct & "</td><td>" & sTRBPct & "</td><td>" & sASTPct & "</td><td>" & sSTLPct & "</td><td>" & sBLKPct & "</td><td>" & sTOPct & "</td><td>" & CStr(BASIC_TO_AST) & "</td><td>" & sUSGPct & "</td></tr>")
                     Else
                         tmpString.Append("<tr><td data-sort=" & CStr(PlayerList.Item(CheckString(i)).Position) & ">" & ConvertPosition(PlayerList.Item(CheckString(i)).Position) & "</td><td><a href=" & PlayerList.Item(CheckString(i)).GetUniqueID & ".html>" & PlayerDesc & "</a></td><td>0.0</td><td>0.0</td><td>0.0</td><td>0.0</td><td>.000</td><td>.000</td><td>0.0</td><td>0.0</td><td>0.0</td><td>0.0</td><td>0.0</td><td>0.0</td><td>0.0</td><td>0.0</td><td>0.0</td></tr>")
                     End If
