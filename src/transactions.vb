@@ -62,21 +62,32 @@ Public Class transactions
 
         Return sSQL.ToString
     End Function
-    Private Function matchesFilter(sAction As String, iTranType As Integer) As Boolean
+    ''' <summary>
+    ''' Whether an action passes the page's filter (0 keeps every action). Filtering is a
+    ''' case-sensitive substring search on the action text, so an action is kept when any keyword
+    ''' of its type appears in it.
+    ''' </summary>
+    Private Function MatchesFilter(sAction As String, iTranType As Integer) As Boolean
         Dim iPos As Integer = -1
         If iTranType = 0 Then Return True
         If iTranType = 1 Then
+            'trade
             iPos = sAction.IndexOf("trade")
         ElseIf iTranType = 2 Then
+            'signings
             iPos = sAction.IndexOf("sign")
+            ' "sign" also matches inside "assign", so assignments are dropped here unless one of
+            ' the later keywords matches.
             If iPos >= 0 Then If sAction.IndexOf("assign") >= 0 Then iPos = -1
             If iPos = -1 Then iPos = sAction.IndexOf("re-sign")
             If iPos = -1 Then iPos = sAction.IndexOf("release")
             If iPos = -1 Then iPos = sAction.IndexOf("fire")
         ElseIf iTranType = 3 Then
+            'demotions
             iPos = sAction.IndexOf("assign")
             If iPos = -1 Then iPos = sAction.IndexOf("recall")
         ElseIf iTranType = 4 Then
+            'options
             iPos = sAction.IndexOf("option")
             If iPos = -1 Then iPos = sAction.IndexOf("renounced")
             If iPos = -1 Then iPos = sAction.IndexOf("qualifying")
@@ -95,7 +106,6 @@ Public Class transactions
         Dim iTeamStartNum As Integer    '1,33,or 65
         Dim iTeamEndNum As Integer      '32,64,or 136
         Dim iCurrentDate As Integer
-        Dim iTeamInLeague As Integer
         Dim iTranType As Integer
         Dim iTransNum As Integer
         Dim bPrint As Boolean
@@ -140,37 +150,7 @@ Public Class transactions
                 While iIndex >= 1
                     If TransactionList.Item(iIndex).GameDate = iCurrentDate And TransactionList.Item(iIndex).TeamID >= iTeamStartNum And TransactionList.Item(iIndex).TeamID <= iTeamEndNum Then
                         'print transaction
-                        If iTranType = 0 Then
-                            bPrint = True
-                        Else
-                            bPrint = False
-                            ' Filtering is a case-sensitive substring search on the action text,
-                            ' so an action is kept when any keyword of its type appears in it.
-                            If iTranType = 1 Then
-                                'trade
-                                iTeamInLeague = TransactionList.Item(iIndex).GetAction.IndexOf("trade")
-                            ElseIf iTranType = 2 Then
-                                'signings
-                                iTeamInLeague = TransactionList.Item(iIndex).GetAction.IndexOf("sign")
-                                ' "sign" also matches inside "assign", so assignments are dropped
-                                ' here unless one of the later keywords matches.
-                                If iTeamInLeague >= 0 Then If TransactionList.Item(iIndex).GetAction.IndexOf("assign") >= 0 Then iTeamInLeague = -1
-                                If iTeamInLeague = -1 Then iTeamInLeague = TransactionList.Item(iIndex).GetAction.IndexOf("re-sign")
-                                If iTeamInLeague = -1 Then iTeamInLeague = TransactionList.Item(iIndex).GetAction.IndexOf("release")
-                                If iTeamInLeague = -1 Then iTeamInLeague = TransactionList.Item(iIndex).GetAction.IndexOf("fire")
-                            ElseIf iTranType = 3 Then
-                                'demotions
-                                iTeamInLeague = TransactionList.Item(iIndex).GetAction.IndexOf("assign")
-                                If iTeamInLeague = -1 Then iTeamInLeague = TransactionList.Item(iIndex).GetAction.IndexOf("recall")
-                            ElseIf iTranType = 4 Then
-                                'options
-                                iTeamInLeague = TransactionList.Item(iIndex).GetAction.IndexOf("option")
-                                If iTeamInLeague = -1 Then iTeamInLeague = TransactionList.Item(iIndex).GetAction.IndexOf("renounced")
-                                If iTeamInLeague = -1 Then iTeamInLeague = TransactionList.Item(iIndex).GetAction.IndexOf("qualifying")
-                                If iTeamInLeague = -1 Then iTeamInLeague = TransactionList.Item(iIndex).GetAction.IndexOf("extend")
-                            End If
-                            If iTeamInLeague <> -1 Then bPrint = True
-                        End If
+                        bPrint = MatchesFilter(TransactionList.Item(iIndex).GetAction, iTranType)
                         If bPrint = True Then
                             iTransNum = iTransNum + 1
                             ' The date header is written only before the first matching entry, so
@@ -199,7 +179,7 @@ Public Class transactions
                 iTransNum = 0
                 iIndex = TransactionList.Count
                 While iIndex >= 1
-                    If TransactionList.Item(iIndex).GameDate = iCurrentDate And TransactionList.Item(iIndex).TeamID >= iTeamStartNum And TransactionList.Item(iIndex).TeamID <= iTeamEndNum And matchesFilter(TransactionList.Item(iIndex).GetAction, iTranType) Then
+                    If TransactionList.Item(iIndex).GameDate = iCurrentDate And TransactionList.Item(iIndex).TeamID >= iTeamStartNum And TransactionList.Item(iIndex).TeamID <= iTeamEndNum And MatchesFilter(TransactionList.Item(iIndex).GetAction, iTranType) Then
                         iTransNum = iTransNum + 1
                         If iTransNum = 1 Then sBuilder.Append("<tr><td><b>" & ConvertFullDate(iCurrentDate, False) & "</b></td></tr>")
                         sBuilder.Append("<tr><td><image src='disk://graphics/logos/" & TeamList.Item(TransactionList.Item(iIndex).TeamID).GetLogoPath & "' height='15' width='15'> " & TransactionList.Item(iIndex).GetAction & "</td></tr>")
@@ -226,7 +206,7 @@ Public Class transactions
                 End If
                 iIndex = TransactionList.Count
                 While iIndex >= 1
-                    If TransactionList.Item(iIndex).GameDate = iCurrentDate And TransactionList.Item(iIndex).TeamID >= iTeamStartNum And TransactionList.Item(iIndex).TeamID <= iTeamEndNum And matchesFilter(TransactionList.Item(iIndex).GetAction, iTranType) Then
+                    If TransactionList.Item(iIndex).GameDate = iCurrentDate And TransactionList.Item(iIndex).TeamID >= iTeamStartNum And TransactionList.Item(iIndex).TeamID <= iTeamEndNum And MatchesFilter(TransactionList.Item(iIndex).GetAction, iTranType) Then
                         iTransNum = iTransNum + 1
                         sBuilder.Append("<tr><td><image src='disk://graphics/logos/" & TeamList.Item(TransactionList.Item(iIndex).TeamID).GetLogoPath & "' height='15' width='15'> " & TransactionList.Item(iIndex).GetAction & "</td></tr>")
                     ElseIf TransactionList.Item(iIndex).GameDate < iCurrentDate Then
