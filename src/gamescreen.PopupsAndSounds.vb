@@ -277,7 +277,7 @@ Public Partial Class gamescreen
             End If
 
             ' Only the position, jersey, name, stat line and logo are sent to the toast.
-            g_webUI.executeJavaScript("showInfoToast('" & sPos & " - #" & sJersey & "  " & Replace(Replace(sFirst, "\", "\\"), "'", "\'") & " " & Replace(Replace(sLast, "\", "\\"), "'", "\'") & "', '" & sExtra & "', '" & sLogo & "')")
+            g_webUI.executeJavaScript("showInfoToast('" & sPos & " - #" & sJersey & "  " & JsText(sFirst) & " " & JsText(sLast) & "', '" & sExtra & "', '" & sLogo & "')")
         End If
     End Sub
 
