@@ -663,10 +663,10 @@ Partial Public Class gamescreen
 
             Dim mPieces As Boolean = False                                                  'don't want to start subloop unless I'm setting the remaining array after the point guard slots
             mTeam(iSlot).Depth_PG1 = mTeam(iSlot).DepthChart(1)
-            mTeam(iSlot).Depth_PG1 = mTeam(iSlot).DepthChart(2)
-            mTeam(iSlot).Depth_PG1 = mTeam(iSlot).DepthChart(3)
-            mTeam(iSlot).Depth_PG1 = mTeam(iSlot).DepthChart(4)
-            mTeam(iSlot).Depth_PG1 = mTeam(iSlot).DepthChart(5)
+            mTeam(iSlot).Depth_SG1 = mTeam(iSlot).DepthChart(2)
+            mTeam(iSlot).Depth_SF1 = mTeam(iSlot).DepthChart(3)
+            mTeam(iSlot).Depth_PF1 = mTeam(iSlot).DepthChart(4)
+            mTeam(iSlot).Depth_C1 = mTeam(iSlot).DepthChart(5)
             ' Depth_Bench(1..7) mirrors DepthChart(6..12).
             For I = 6 To 12
                 mTeam(iSlot).Depth_Bench(I - 5) = mTeam(iSlot).DepthChart(I)

@@ -101,6 +101,26 @@ Public Class ExhibitionTests
     End Sub
 
     ''' <summary>
+    ''' At the tip each side's first string, PG to C, is slots 1 to 5 of its depth chart: the
+    ''' substitutions fall back on them when the bench has no one left for a position.
+    ''' </summary>
+    <Fact>
+    Public Sub TheGameTakesEachPositionsFirstStringFromTheDepthChart()
+        MakeHistorical()
+        Try
+            StartMatchup(0)
+            Dim oFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+            Dim oPage As Object = GetType(WebUI).GetField("mPage", oFlags).GetValue(g_webUI)
+            For Each oTeam As Object In oPage.GetType().GetField("mTeam", oFlags).GetValue(oPage)
+                Assert.Equal(CType(oTeam.DepthChart, Integer()).Skip(1).Take(5), {oTeam.Depth_PG1, oTeam.Depth_SG1, oTeam.Depth_SF1, oTeam.Depth_PF1, oTeam.Depth_C1}.Cast(Of Integer)())
+            Next
+        Finally
+            ExhibGame = False
+            File.Delete(Historical)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' The user's coach (home) yells at the referee until he is threatened with a technical, then
     ''' calls a time-out: the technical is charged once and the time-out taken, and he stays.
     ''' </summary>
